@@ -109,6 +109,7 @@ Partial Class frmAnnexure4
         Me.grid.Location = New System.Drawing.Point(6, 16)
         Me.grid.Name = "grid"
         Me.grid.OcxState = CType(resources.GetObject("grid.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.grid.Design = resources.GetString("grid.Design")
         Me.grid.Size = New System.Drawing.Size(596, 149)
         Me.grid.TabIndex = 0
         '

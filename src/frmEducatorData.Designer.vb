@@ -132,6 +132,7 @@ Partial Class frmEducatorData
         Me.gridgeneral.Location = New System.Drawing.Point(12, 48)
         Me.gridgeneral.Name = "gridgeneral"
         Me.gridgeneral.OcxState = CType(resources.GetObject("gridgeneral.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.gridgeneral.Design = resources.GetString("gridgeneral.Design")
         Me.gridgeneral.Size = New System.Drawing.Size(895, 619)
         Me.gridgeneral.TabIndex = 0
         '

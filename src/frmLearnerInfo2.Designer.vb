@@ -146,6 +146,7 @@ Partial Class frmLearnerInfo2
         Me.gridEnrolment.Location = New System.Drawing.Point(9, 19)
         Me.gridEnrolment.Name = "gridEnrolment"
         Me.gridEnrolment.OcxState = CType(resources.GetObject("gridEnrolment.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.gridEnrolment.Design = resources.GetString("gridEnrolment.Design")
         Me.gridEnrolment.Size = New System.Drawing.Size(858, 528)
         Me.gridEnrolment.TabIndex = 0
         '

@@ -146,6 +146,7 @@ Partial Class frmLearnerInfo2_1
         Me.gridRace.Location = New System.Drawing.Point(9, 19)
         Me.gridRace.Name = "gridRace"
         Me.gridRace.OcxState = CType(resources.GetObject("gridRace.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.gridRace.Design = resources.GetString("gridRace.Design")
         Me.gridRace.Size = New System.Drawing.Size(679, 294)
         Me.gridRace.TabIndex = 0
         '

@@ -132,6 +132,7 @@ Partial Class frmLearnerInfo3
 		Me.gridAge.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
 		Me.gridAge.Name = "gridAge"
 		Me.gridAge.OcxState = CType(resources.GetObject("gridAge.OcxState"), System.Windows.Forms.AxHost.State)
+		Me.gridAge.Design = resources.GetString("gridAge.Design")
 		Me.gridAge.Size = New System.Drawing.Size(819, 626)
 		Me.gridAge.TabIndex = 0
 		Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)

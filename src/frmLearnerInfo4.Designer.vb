@@ -156,6 +156,7 @@ Partial Class frmLearnerInfo4
         Me.gridAge.Location = New System.Drawing.Point(7, 20)
         Me.gridAge.Name = "gridAge"
         Me.gridAge.OcxState = CType(resources.GetObject("gridAge.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.gridAge.Design = resources.GetString("gridAge.Design")
         Me.gridAge.Size = New System.Drawing.Size(716, 505)
         Me.gridAge.TabIndex = 0
         '

@@ -134,6 +134,7 @@ Partial Class frmLearnerInfo6
         Me.gridHomeLang.Location = New System.Drawing.Point(7, 14)
         Me.gridHomeLang.Name = "gridHomeLang"
         Me.gridHomeLang.OcxState = CType(resources.GetObject("gridHomeLang.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.gridHomeLang.Design = resources.GetString("gridHomeLang.Design")
         Me.gridHomeLang.Size = New System.Drawing.Size(670, 634)
         Me.gridHomeLang.TabIndex = 0
         '

@@ -66,7 +66,7 @@ Partial Public Class frmLearnerInfo6
 
         If CheckSaveButton(cmdSave, Me) = True Then
             frmLearnerInfo7_new_b4.Show()
-            Me.Close()
+            Me.Dispose()
         End If
     End Sub
     Private Sub cmdPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrevious.Click
@@ -74,7 +74,7 @@ Partial Public Class frmLearnerInfo6
 
         If CheckSaveButton(cmdSave, Me) = True Then
             frmLearnerInfo5_2.Show()
-            Me.Close()
+            Me.Dispose()
         End If
     End Sub
     Private Sub cmdMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMenu.Click

@@ -132,6 +132,7 @@ Partial Class frmLearnerInfo7_new_b4
         Me.gridProgram.Location = New System.Drawing.Point(7, 19)
         Me.gridProgram.Name = "gridProgram"
         Me.gridProgram.OcxState = CType(resources.GetObject("gridProgram.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.gridProgram.Design = resources.GetString("gridProgram.Design")
         Me.gridProgram.Size = New System.Drawing.Size(785, 261)
         Me.gridProgram.TabIndex = 0
         '

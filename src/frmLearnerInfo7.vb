@@ -1,0 +1,4 @@
+' A page that is not part of this code: a plain form, so that Previous and Next can open it.
+Public Class frmLearnerInfo7
+    Inherits System.Windows.Forms.Form
+End Class
