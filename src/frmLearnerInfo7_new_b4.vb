@@ -169,10 +169,10 @@ Public Class frmLearnerInfo7_new_b4
                 ' A row with any nonzero number but a blank programme or course name stops the
                 ' save here. Rows 1 to 10 above this one have already been inserted, and the rows
                 ' after it are not.
-                If (IsNothing(Pname) Or CStr(Pname).Trim = "" Or IsNothing(Cname) Or CStr(Cname).Trim = "") And (Not IsNothing(NQFLevel) Or Not IsNothing(Nqffield) Or Not IsNothing(Credit) Or Not IsNothing(Credit_bearing) Or Not IsNothing(Enrolment)) Then
+                If (IsNothing(Pname) OrElse CStr(Pname).Trim = "" OrElse IsNothing(Cname) OrElse CStr(Cname).Trim = "") And (Not IsNothing(NQFLevel) Or Not IsNothing(Nqffield) Or Not IsNothing(Credit) Or Not IsNothing(Credit_bearing) Or Not IsNothing(Enrolment)) Then
                     UserMessage("YOU ARE TRYING TO SAVE A RECORD WITH BLANKS IN THE NAME FIELD. PLEASE ENTER THE PROGRAMME NAME AND COURSE NAME BEFORE SAVING")
                     Exit Sub
-                ElseIf (IsNothing(Pname) Or CStr(Pname).Trim = "") And (IsNothing(Cname) Or CStr(Cname).Trim = "") And (IsNothing(NQFLevel) Or CInt(NQFLevel) = 0) And (IsNothing(Nqffield) Or CInt(Nqffield) = 0) And (IsNothing(Credit) Or CInt(Credit) = 0) And (IsNothing(Credit_bearing) Or CInt(Credit_bearing) = 0) And (IsNothing(Enrolment) Or CInt(Enrolment) = 0) Then
+                ElseIf (IsNothing(Pname) OrElse CStr(Pname).Trim = "") And (IsNothing(Cname) OrElse CStr(Cname).Trim = "") And (IsNothing(NQFLevel) Or CInt(NQFLevel) = 0) And (IsNothing(Nqffield) Or CInt(Nqffield) = 0) And (IsNothing(Credit) Or CInt(Credit) = 0) And (IsNothing(Credit_bearing) Or CInt(Credit_bearing) = 0) And (IsNothing(Enrolment) Or CInt(Enrolment) = 0) Then
                     '** if the whole row has no entry it will ignore saving the row
 
                 ElseIf IsNothing(NQFLevel) Then
