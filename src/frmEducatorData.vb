@@ -44,7 +44,7 @@ Public Class frmEducatorData
             ' A new educator starts with the given ID filled in, so it is saved even if the user
             ' does not retype it.
             gridgeneral.SetText(2, 10, Vedid)
-            gridgeneral.SetText(6, 10, Vedid)
+            gridgeneral.SetText(5, 10, Vedid)
         End If
 
         'Hide EMIS and table name

@@ -360,6 +360,7 @@ Public Class frmLearnerInfo3
     Private Sub frmLearnerInfo3_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'UPGRADE_WARNING: Couldn't resolve default property of object closeApplicationFlag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If closeApplicationFlag Then
+            closeApplicationFlag = False
             Application.Exit()
         End If
 

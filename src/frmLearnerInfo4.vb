@@ -305,6 +305,7 @@ Public Class frmLearnerInfo4
         ' The flag stays True from Load when the window is closed directly, and in that case the
         ' whole application exits.
         If closeApplicationFlag Then
+            closeApplicationFlag = False
             Application.Exit()
         End If
     End Sub

@@ -282,7 +282,7 @@ Partial Public Class frmLearnerInfo6
 
     Private Sub frmLearnerInfo6_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If closeApplicationFlag = True Then
-
+            closeApplicationFlag = False
             System.Windows.Forms.Application.Exit()
 
         End If

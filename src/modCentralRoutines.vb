@@ -163,6 +163,7 @@ Module modCentralRoutines
         ' Scans column 1 of the target every TSkipConstant rows from row 4 for the first empty
         ' block. If no block is empty, nothing is copied.
         For r = 4 To TmaxRow Step TSkipConstant
+            vtext = Nothing
             gridTarget.GetText(1, r, vtext)
             If Len(vtext) = 0 Then
                 ''this is empty, so copy the source rows into the target starting at this row
@@ -175,6 +176,7 @@ Module modCentralRoutines
                             ' OLE value) are copied. Cells in other colours keep the target's own
                             ' labels.
                             If .BackColor.Equals(Color.White) Or System.Drawing.ColorTranslator.ToOle(.BackColor) = 15390207 Then
+                                vtext = Nothing
                                 gridSource.GetText(c, srow, vtext)
                                 ' Source row srow lands at target row r + srow - 4. For example,
                                 ' with r = 10, source rows 4 to 6 go to target rows 10 to 12.
@@ -245,6 +247,7 @@ Module modCentralRoutines
                         If .BackColor.Equals(Color.White) Then
                             ' Reverses the mapping in InsertSubject: target row TActiveRow + r - 4
                             ' goes back to source row r.
+                            vttext = Nothing
                             gridTarget.GetText(c, (TActiveRow + r - 4), vttext)
                             gridSource.SetText(c, r, vttext)
                         End If

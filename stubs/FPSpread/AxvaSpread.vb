@@ -73,6 +73,7 @@ Namespace AxFPSpread
         ''' <summary>The sheet design text (see the top of this file).</summary>
         Public WriteOnly Property Design As String
             Set(ByVal value As String)
+                busy = True
                 For Each line As String In value.Split(ControlChars.Lf)
                     Dim w() As String = line.Trim().Split(New Char() {" "c}, 4, StringSplitOptions.RemoveEmptyEntries)
                     If w.Length < 2 Then Continue For
@@ -112,6 +113,7 @@ Namespace AxFPSpread
                             formulas(Cell(n(0), n(1))) = n.GetRange(2, n.Count - 2).ToArray()
                     End Select
                 Next
+                busy = False
             End Set
         End Property
 
@@ -204,10 +206,11 @@ Namespace AxFPSpread
             Return True
         End Function
 
+        ''' <summary>Clears the entry cells in the range; labels stay and the totals follow.</summary>
         Public Sub ClearRange(ByVal col As Integer, ByVal row As Integer, ByVal col2 As Integer, ByVal row2 As Integer, ByVal dataOnly As Boolean)
             For r As Integer = Math.Max(row, 1) To Math.Min(row2, RowCount)
                 For c As Integer = Math.Max(col, 1) To Math.Min(col2, ColumnCount)
-                    Store(Cell(c, r), Nothing)
+                    If Cell(c, r).Tag IsNot Nothing Then Store(Cell(c, r), Nothing)
                 Next
             Next
             Recalculate()
