@@ -45,7 +45,6 @@ Namespace AxFPSpread
         Private Shared ReadOnly Shade As Color = Color.FromArgb(221, 231, 242)
         Private ReadOnly formulas As New Dictionary(Of DataGridViewCell, Integer())
         Private busy As Boolean
-        Private printRow As Integer
 
         Public Property Row As Integer = -1
         Public Property Col As Integer = -1
@@ -272,50 +271,51 @@ Namespace AxFPSpread
             RaiseEvent EditChange(Me, New _DSpreadEvents_EditChangeEvent(e.ColumnIndex + 1, e.RowIndex + 1))
         End Sub
 
-        ''' <summary>Prints the visible rows and columns with their texts on the default printer.</summary>
+        ''' <summary>Prints the visible rows and columns with their texts on the default printer, on one page.</summary>
         Public Sub PrintSheet()
             Dim doc As New PrintDocument
             doc.DefaultPageSettings.Landscape = (PrintOrientation = FPSpread.PrintOrientationConstants.PrintOrientationLandscape)
             If PrintMarginLeft > 0 Then doc.DefaultPageSettings.Margins.Left = CInt(PrintMarginLeft / 14.4)
             If PrintMarginTop > 0 Then doc.DefaultPageSettings.Margins.Top = CInt(PrintMarginTop / 14.4)
-            printRow = 0
             AddHandler doc.PrintPage, AddressOf PrintPage
             doc.Print()
         End Sub
 
         Private Sub PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-            Dim width As Integer = 0
+            Dim width As Integer = 0, height As Integer = 0
             For Each c As DataGridViewColumn In Columns
                 If c.Visible Then width += c.Width
             Next
-            Dim scale As Single = Math.Min(1.0F, CSng(e.MarginBounds.Width / Math.Max(width, 1)))
-            Dim cellFont As New Font(Font.FontFamily, Font.Size * scale)
-            Dim y As Single = e.MarginBounds.Top
+            For Each r As DataGridViewRow In Rows
+                If r.Visible Then height += r.Height
+            Next
+            ' Drawn in points: the sheet's pixels are 3/4 point on screen, the margins are in 1/100 inch.
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            Dim left As Single = e.MarginBounds.Left * 0.72F, y As Single = e.MarginBounds.Top * 0.72F
             If PrintHeader <> "" Then
-                e.Graphics.DrawString(PrintHeader, Font, Brushes.Black, e.MarginBounds.Left, y)
+                e.Graphics.DrawString(PrintHeader, Font, Brushes.Black, left, y)
                 y += Font.GetHeight(e.Graphics) * 2
             End If
-            Do While printRow < RowCount
-                Dim r As DataGridViewRow = Rows(printRow)
-                Dim h As Single = r.Height * scale
+            Dim scale As Single = Math.Min(0.75F, Math.Min(e.MarginBounds.Width * 0.72F / Math.Max(width, 1), (e.MarginBounds.Bottom * 0.72F - y) / Math.Max(height, 1)))
+            Dim cellFont As New Font(Font.FontFamily, Font.Size * scale)
+            For Each r As DataGridViewRow In Rows
                 If r.Visible Then
-                    If y + h > e.MarginBounds.Bottom AndAlso y > e.MarginBounds.Top Then
-                        e.HasMorePages = True
-                        Return
-                    End If
-                    Dim x As Single = e.MarginBounds.Left
+                    Dim x As Single = left
                     For Each c As DataGridViewColumn In Columns
                         If c.Visible Then
-                            Dim box As New RectangleF(x, y, c.Width * scale, h)
+                            Dim box As New RectangleF(x, y, c.Width * scale, r.Height * scale)
                             e.Graphics.DrawRectangle(Pens.Gray, box.X, box.Y, box.Width, box.Height)
-                            e.Graphics.DrawString(CStr(If(r.Cells(c.Index).Value, "")), cellFont, Brushes.Black, box)
+                            Dim t As String = CStr(If(r.Cells(c.Index).Value, ""))
+                            Do While t <> "" AndAlso e.Graphics.MeasureString(t, cellFont).Width > box.Width
+                                t = t.Substring(0, t.Length - 1)
+                            Loop
+                            e.Graphics.DrawString(t, cellFont, Brushes.Black, box.X + 1, box.Y + 1)
                             x += box.Width
                         End If
                     Next
-                    y += h
+                    y += r.Height * scale
                 End If
-                printRow += 1
-            Loop
+            Next
         End Sub
     End Class
 End Namespace
