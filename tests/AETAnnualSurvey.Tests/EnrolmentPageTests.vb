@@ -7,12 +7,6 @@ Public Class EnrolmentPageTests
 
     Private Const Centre As String = " NatEMIS = 500100200 AND CaptureCD = 1 AND DataYear = 2016"
 
-    Private Shared Function At(ByVal grid As AxvaSpread, ByVal col As Integer, ByVal row As Integer) As Object
-        Dim v As Object = Nothing
-        grid.GetText(col, row, v)
-        Return v
-    End Function
-
     ''' <summary>A locked cell takes no typing: it stays as it was.</summary>
     Private Shared Function Locked(ByVal grid As AxvaSpread, ByVal col As Integer, ByVal row As Integer) As Boolean
         Dim before As Object = At(grid, col, row)

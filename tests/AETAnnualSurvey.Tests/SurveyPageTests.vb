@@ -5,12 +5,6 @@ Imports AxFPSpread
 Public Class SurveyPageTests
     Inherits ProgramTest
 
-    Private Shared Function Cell(ByVal grid As AxvaSpread, ByVal col As Integer, ByVal row As Integer) As Object
-        Dim v As Object = Nothing
-        grid.GetText(col, row, v)
-        Return v
-    End Function
-
     ''' <summary>Types each "col,row,keys" entry into its cell.</summary>
     Private Shared Sub TypeCells(ByVal grid As AxvaSpread, ByVal ParamArray entries() As String)
         For Each entry As String In entries
@@ -39,8 +33,8 @@ Public Class SurveyPageTests
         cn.Execute("INSERT INTO tbl_Learner_Language VALUES (" & Emis & ",1,3,3,2,2,0,2,2016)")  ' LOLT 3, level 2
         Dim page As frmLearnerInfo6 = Open(Pages.frmLearnerInfo6)
         Dim grid As AxvaSpread = page.gridHomeLang
-        Assert.Equal(5.0, Cell(grid, 2, 7))
-        Assert.Equal(2.0, Cell(grid, 3, 26))
+        Assert.Equal(5.0, At(grid, 2, 7))
+        Assert.Equal(2.0, At(grid, 3, 26))
 
         TypeInto(grid, 2, 24, "5")
         Assert.Equal(Color.Yellow, page.cmdSave.BackColor)
@@ -63,7 +57,7 @@ Public Class SurveyPageTests
     Public Sub Programmes_save_replaces_the_rows_and_reload_shows_them()
         cn.Execute("INSERT INTO tbl_LearningProgramme VALUES (" & Emis & ",3,1,'Literacy','Reading',1,2,2016,10,1,25)")
         Dim page As frmLearnerInfo7_new_b4 = Open(Pages.frmLearnerInfo7_new_b4)
-        Assert.Equal("Literacy", Cell(page.gridProgram, 2, 6))
+        Assert.Equal("Literacy", At(page.gridProgram, 2, 6))
         TypeCells(page.gridProgram, "2,7,Numeracy", "5,7,Counting", "8,7,2", "9,7,3", "10,7,12", "11,7,1", "12,7,30")
         Assert.Equal("", SaveAndMessage(page.cmdSave))
         Assert.Equal(2, Count("tbl_LearningProgramme", "NatEMIS = " & Emis))
@@ -71,9 +65,9 @@ Public Class SurveyPageTests
 
         page.Dispose()
         page = Open(Pages.frmLearnerInfo7_new_b4)
-        Assert.Equal("Numeracy", Cell(page.gridProgram, 2, 7))
-        Assert.Equal("Counting", Cell(page.gridProgram, 5, 7))
-        Assert.Equal(30.0, Cell(page.gridProgram, 12, 7))
+        Assert.Equal("Numeracy", At(page.gridProgram, 2, 7))
+        Assert.Equal("Counting", At(page.gridProgram, 5, 7))
+        Assert.Equal(30.0, At(page.gridProgram, 12, 7))
     End Sub
 
     <Fact>
@@ -106,17 +100,17 @@ Public Class SurveyPageTests
         cn.Execute("INSERT INTO tbl_AnnexureA VALUES (" & Emis & ",3,1,50,2016,2)")
         cn.Execute("INSERT INTO tbl_AnnexureA VALUES (" & Emis & ",3,1,182,2016,9)")
         Dim page As frmAnnexure4 = Open(Pages.frmAnnexure4)
-        Assert.Equal(9.0, Cell(page.grid, 2, 5))
-        Assert.Equal(11.0, Val(Cell(page.grid, 5, 7)))
+        Assert.Equal(9.0, At(page.grid, 2, 5))
+        Assert.Equal(11.0, Val(At(page.grid, 5, 7)))
 
         TypeInto(page.grid, 2, 5, "1")
         Assert.Equal(Color.Yellow, page.cmdSave.BackColor)
-        Assert.Equal(3.0, Val(Cell(page.grid, 5, 7)))
+        Assert.Equal(3.0, Val(At(page.grid, 5, 7)))
         Assert.Contains("MUST EQUAL", SaveAndMessage(page.cmdSave))
         Assert.Equal(9, CInt(Scalar("SELECT sum(Quantity) FROM tbl_AnnexureA WHERE CountryCD = 182")))
 
         TypeCells(page.grid, "2,4,1", "2,7,1")
-        Assert.Equal(5.0, Val(Cell(page.grid, 5, 7)))
+        Assert.Equal(5.0, Val(At(page.grid, 5, 7)))
         Assert.Equal("", SaveAndMessage(page.cmdSave))
         Assert.Equal(4, Count("tbl_AnnexureA", "NatEmis = " & Emis))
         Assert.Equal(3, Count("tbl_AnnexureA", "CountryCD IN (181, 182, 184) AND Quantity = 1 AND DataYear = 2016 AND CaptureCD = 1"))
@@ -142,7 +136,7 @@ Public Class SurveyPageTests
     Public Sub New_educator_save_refuses_each_missing_answer_and_highlights_required_cells()
         Dim page As frmEducatorData = OpenEducator("New")
         Dim grid As AxvaSpread = page.gridgeneral
-        Assert.Equal(IdNo, Cell(grid, 2, 10))
+        Assert.Equal(IdNo, At(grid, 2, 10))
         Assert.Contains("surname and the initials", SaveAndMessage(page.cmdSave))
         TypeCells(grid, "8,4,Mokoena", "4,4,T")
         Assert.Contains("question on citizenship", SaveAndMessage(page.cmdSave))
@@ -186,12 +180,12 @@ Public Class SurveyPageTests
 
         page = OpenEducator("Edit")
         Dim grid As AxvaSpread = page.gridgeneral
-        Assert.Equal("Mokoena", Cell(grid, 8, 4))
-        Assert.Equal(IdNo, Cell(grid, 2, 10))
-        Assert.Equal("3", CStr(Cell(grid, 9, 20)))
-        Assert.Equal("First aid", Cell(grid, 2, 28))
-        Assert.Equal(16.0, Cell(grid, 7, 28))
-        Assert.Equal("Red Cross", Cell(grid, 8, 28))
+        Assert.Equal("Mokoena", At(grid, 8, 4))
+        Assert.Equal(IdNo, At(grid, 2, 10))
+        Assert.Equal("3", CStr(At(grid, 9, 20)))
+        Assert.Equal("First aid", At(grid, 2, 28))
+        Assert.Equal(16.0, At(grid, 7, 28))
+        Assert.Equal("Red Cross", At(grid, 8, 28))
     End Sub
 
     <Fact>
@@ -235,15 +229,15 @@ Public Class SurveyPageTests
         list.cmdEdit.PerformClick()
         Application.DoEvents()
         Dim chosen As frmEducatorData = sheets().Single()
-        Assert.Equal("Dlamini", Cell(chosen.gridgeneral, 8, 4))
-        Assert.Equal(IdNo, Cell(chosen.gridgeneral, 2, 10))
+        Assert.Equal("Dlamini", At(chosen.gridgeneral, 8, 4))
+        Assert.Equal(IdNo, At(chosen.gridgeneral, 2, 10))
         chosen.Dispose()
 
         list.txtIDNumber.Text = " 8002025800082 "
         list.cmdNew.PerformClick()
         Application.DoEvents()
         Dim fresh As frmEducatorData = sheets().Single()
-        Assert.Equal("8002025800082", Cell(fresh.gridgeneral, 2, 10))
-        Assert.Null(Cell(fresh.gridgeneral, 8, 4))
+        Assert.Equal("8002025800082", At(fresh.gridgeneral, 2, 10))
+        Assert.Null(At(fresh.gridgeneral, 8, 4))
     End Sub
 End Class

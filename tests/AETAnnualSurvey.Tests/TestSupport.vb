@@ -62,6 +62,13 @@ Public MustInherit Class ProgramTest
         Return page
     End Function
 
+    ''' <summary>A grid cell's value as GetText gives it: Nothing when empty.</summary>
+    Protected Shared Function At(ByVal grid As AxvaSpread, ByVal col As Integer, ByVal row As Integer) As Object
+        Dim v As Object = Nothing
+        grid.GetText(col, row, v)
+        Return v
+    End Function
+
     ''' <summary>
     ''' Types into a grid cell as the user does: each key goes to the cell editor as a typed character,
     ''' then the edit ends as Enter ends it.
