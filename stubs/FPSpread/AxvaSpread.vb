@@ -300,15 +300,27 @@ Namespace AxFPSpread
             Dim cellFont As New Font(Font.FontFamily, Font.Size * scale)
             For Each r As DataGridViewRow In Rows
                 If r.Visible Then
-                    Dim x As Single = left
+                    Dim x As Single = left, runEnd As Single = 0
                     For Each c As DataGridViewColumn In Columns
                         If c.Visible Then
                             Dim box As New RectangleF(x, y, c.Width * scale, r.Height * scale)
-                            e.Graphics.DrawRectangle(Pens.Gray, box.X, box.Y, box.Width, box.Height)
                             Dim t As String = CStr(If(r.Cells(c.Index).Value, ""))
-                            Do While t <> "" AndAlso e.Graphics.MeasureString(t, cellFont).Width > box.Width
+                            ' The text runs on into the empty cells to its right, up to a filled cell or the edge.
+                            Dim room As Single = box.Width
+                            For k As Integer = c.Index + 1 To ColumnCount - 1
+                                If Not Columns(k).Visible Then Continue For
+                                If CStr(If(r.Cells(k).Value, "")) <> "" Then Exit For
+                                room += Columns(k).Width * scale
+                            Next
+                            Do While t <> "" AndAlso e.Graphics.MeasureString(t, cellFont).Width > room
                                 t = t.Substring(0, t.Length - 1)
                             Loop
+                            ' No grid line is drawn through a text that runs on.
+                            If box.X >= runEnd Then e.Graphics.DrawLine(Pens.Gray, box.X, box.Y, box.X, box.Bottom)
+                            runEnd = Math.Max(runEnd, box.X + e.Graphics.MeasureString(t, cellFont).Width)
+                            If box.Right >= runEnd Then e.Graphics.DrawLine(Pens.Gray, box.Right, box.Y, box.Right, box.Bottom)
+                            e.Graphics.DrawLine(Pens.Gray, box.X, box.Y, box.Right, box.Y)
+                            e.Graphics.DrawLine(Pens.Gray, box.X, box.Bottom, box.Right, box.Bottom)
                             e.Graphics.DrawString(t, cellFont, Brushes.Black, box.X + 1, box.Y + 1)
                             x += box.Width
                         End If

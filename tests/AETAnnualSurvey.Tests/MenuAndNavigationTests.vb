@@ -118,18 +118,22 @@ Public Class MenuAndNavigationTests
     End Sub
 
     <Fact>
-    Public Sub Print_Page_prints_the_sheet_with_its_heading_rows_to_the_default_printer()
+    Public Sub Print_Page_prints_the_sheet_with_its_whole_heading_rows_to_the_default_printer()
         Dim pdfs As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "PDF")
-        Dim before As Integer = If(IO.Directory.Exists(pdfs), IO.Directory.GetFiles(pdfs).Length, 0)
-        Dim page = Open(Pages.frmLearnerInfo2)
+        Dim before As String() = If(IO.Directory.Exists(pdfs), IO.Directory.GetFiles(pdfs), New String() {})
+        Dim page = Open(Pages.frmLearnerInfo7_new_b4)
         page.cmdPrintPage.PerformClick()
         Assert.Equal(1, Dialogs.PrintDialogs)
         Assert.Empty(Dialogs.Messages)
-        Assert.False(page.gridEnrolment.Rows(0).Visible Or page.gridEnrolment.Rows(1).Visible)
+        Assert.False(page.gridProgram.Rows(0).Visible Or page.gridProgram.Rows(1).Visible)
+        ' The new PDF is read once cups-pdf has finished it, that is, once its text shows the heading.
+        Dim text As String = ""
         For i As Integer = 1 To 60
-            If IO.Directory.Exists(pdfs) AndAlso IO.Directory.GetFiles(pdfs).Length > before Then Exit For
+            Dim printed As String = If(IO.Directory.Exists(pdfs), IO.Directory.GetFiles(pdfs).Except(before).FirstOrDefault(), Nothing)
+            If printed IsNot Nothing Then text = Process.Start(New ProcessStartInfo("pdftotext", """" & printed & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd()
+            If text.Contains("EMIS") Then Exit For
             Threading.Thread.Sleep(500)
         Next
-        Assert.True(IO.Directory.GetFiles(pdfs).Length > before, "no PDF came out of the default printer")
+        Assert.Contains("EMIS NUMBER: " & Emis, text)
     End Sub
 End Class

@@ -136,7 +136,7 @@ Public Class SurveyPageTests
     Public Sub New_educator_save_refuses_each_missing_answer_and_highlights_required_cells()
         Dim page As frmEducatorData = OpenEducator("New")
         Dim grid As AxvaSpread = page.gridgeneral
-        Assert.Equal(IdNo, At(grid, 2, 10))
+        Assert.Equal(CDbl(IdNo), At(grid, 2, 10))
         Assert.Contains("surname and the initials", SaveAndMessage(page.cmdSave))
         TypeCells(grid, "8,4,Mokoena", "4,4,T")
         Assert.Contains("question on citizenship", SaveAndMessage(page.cmdSave))
@@ -181,11 +181,31 @@ Public Class SurveyPageTests
         page = OpenEducator("Edit")
         Dim grid As AxvaSpread = page.gridgeneral
         Assert.Equal("Mokoena", At(grid, 8, 4))
-        Assert.Equal(IdNo, At(grid, 2, 10))
+        Assert.Equal(CDbl(IdNo), At(grid, 2, 10))
         Assert.Equal("3", CStr(At(grid, 9, 20)))
         Assert.Equal("First aid", At(grid, 2, 28))
         Assert.Equal(16.0, At(grid, 7, 28))
         Assert.Equal("Red Cross", At(grid, 8, 28))
+    End Sub
+
+    <Fact>
+    Public Sub New_educator_with_a_passport_number_saves_and_edit_loads_passport_and_country()
+        Dim list As frmSelectEducator = Open(Pages.frmSelectEducator)
+        list.txtIDNumber.Text = "P1234567"
+        list.cmdNew.PerformClick()
+        Application.DoEvents()
+        Dim page As frmEducatorData = Application.OpenForms.OfType(Of frmEducatorData)().Single()
+        TypeEducator(page.gridgeneral)
+        TypeCells(page.gridgeneral, "9,8,2", "5,9,Zimbabwe")
+        Assert.Equal("", SaveAndMessage(page.cmdSave))
+        Assert.Equal(1, Count("tbl_educator_information", "IDNumber = 'P1234567' AND citizenship = 2 AND citizenshipcountry = 'Zimbabwe'"))
+
+        page.cmdPrevious.PerformClick()
+        list.lvwEducators.Items(0).Selected = True
+        list.cmdEdit.PerformClick()
+        Application.DoEvents()
+        page = Application.OpenForms.OfType(Of frmEducatorData)().Single()
+        Assert.Equal({"P1234567", "Zimbabwe"}, {At(page.gridgeneral, 5, 10), At(page.gridgeneral, 5, 9)})
     End Sub
 
     <Fact>
@@ -230,14 +250,14 @@ Public Class SurveyPageTests
         Application.DoEvents()
         Dim chosen As frmEducatorData = sheets().Single()
         Assert.Equal("Dlamini", At(chosen.gridgeneral, 8, 4))
-        Assert.Equal(IdNo, At(chosen.gridgeneral, 2, 10))
+        Assert.Equal(CDbl(IdNo), At(chosen.gridgeneral, 2, 10))
         chosen.Dispose()
 
         list.txtIDNumber.Text = " 8002025800082 "
         list.cmdNew.PerformClick()
         Application.DoEvents()
         Dim fresh As frmEducatorData = sheets().Single()
-        Assert.Equal("8002025800082", At(fresh.gridgeneral, 2, 10))
+        Assert.Equal(8002025800082.0, At(fresh.gridgeneral, 2, 10))
         Assert.Null(At(fresh.gridgeneral, 8, 4))
     End Sub
 End Class
