@@ -49,12 +49,13 @@ Module AuditRoutines
         '******************************************************************************
         '******************************************************************************
         rs = New ADODB.Recordset
-        ' The grand totals filter only on NatEmis. They therefore add up all capture codes and
-        ' data years held for the centre, unlike the per-level totals further down, which also
-        ' filter on CaptureCD and DataYear.
+        ' Like the per-level totals further down, the grand totals count only the capture and
+        ' year held in gcaptureCD and gYear.
         rs.Open("SELECT SUM(Quantity) AS [SUM_MALES] FROM tbl_Learner_Enrolled " & _
                 "WHERE GenderCD = 1 " & _
-                "AND NatEmis = " & gEmisnumber.ToString, ModDatabaseConnection.cn)
+                "AND NatEmis = " & gEmisnumber.ToString & " " & _
+                "AND CaptureCD = " & gcaptureCD & " " & _
+                "AND DataYear = " & gYear.ToString, ModDatabaseConnection.cn)
         ' SUM without GROUP BY returns one row even when nothing matches. This branch is therefore
         ' normally taken, and an empty match gives a Null value rather than no row.
         If rs.EOF = False Then
@@ -67,7 +68,9 @@ Module AuditRoutines
         rs = New ADODB.Recordset
         rs.Open("SELECT SUM(Quantity) AS [SUM_FEMALES] FROM tbl_Learner_Enrolled " & _
                 "WHERE GenderCD = 2 " & _
-                "AND NatEmis = " & gEmisnumber.ToString, ModDatabaseConnection.cn)
+                "AND NatEmis = " & gEmisnumber.ToString & " " & _
+                "AND CaptureCD = " & gcaptureCD & " " & _
+                "AND DataYear = " & gYear.ToString, ModDatabaseConnection.cn)
         If rs.EOF = False Then
             short.TryParse(rs("SUM_FEMALES").Value.ToString, Grand_total_females)
         End If
@@ -80,7 +83,9 @@ Module AuditRoutines
         rs.Open("SELECT SUM(Quantity) AS [SUM_LOCAL_MALES] FROM tbl_Learner_Enrolled_Citizenship " & _
                 "WHERE GenderCD = 1 " & _
                 "AND CitezenshipCD = 1 " & _
-                "AND NatEmis = " & gEmisnumber.ToString, ModDatabaseConnection.cn)
+                "AND NatEmis = " & gEmisnumber.ToString & " " & _
+                "AND CaptureCD = " & gcaptureCD & " " & _
+                "AND DataYear = " & gYear.ToString, ModDatabaseConnection.cn)
         If rs.EOF = False Then
             short.TryParse(rs("SUM_LOCAL_MALES").Value.ToString, Grand_total_local_males)
         End If
@@ -89,7 +94,9 @@ Module AuditRoutines
         rs.Open("SELECT SUM(Quantity) AS [SUM_LOCAL_FEMALES] FROM tbl_Learner_Enrolled_Citizenship " & _
                 "WHERE GenderCD = 2 " & _
                 "AND CitezenshipCD = 1 " & _
-                "AND NatEmis = " & gEmisnumber.ToString, ModDatabaseConnection.cn)
+                "AND NatEmis = " & gEmisnumber.ToString & " " & _
+                "AND CaptureCD = " & gcaptureCD & " " & _
+                "AND DataYear = " & gYear.ToString, ModDatabaseConnection.cn)
         If rs.EOF = False Then
             short.TryParse(rs("SUM_LOCAL_FEMALES").Value.ToString, Grand_total_local_females)
         End If
@@ -98,7 +105,9 @@ Module AuditRoutines
         rs.Open("SELECT SUM(Quantity) AS [SUM_FOREIGN_MALES] FROM tbl_Learner_Enrolled_Citizenship " & _
                 "WHERE GenderCD = 1 " & _
                 "AND CitezenshipCD = 2 " & _
-                "AND NatEmis = " & gEmisnumber.ToString, ModDatabaseConnection.cn)
+                "AND NatEmis = " & gEmisnumber.ToString & " " & _
+                "AND CaptureCD = " & gcaptureCD & " " & _
+                "AND DataYear = " & gYear.ToString, ModDatabaseConnection.cn)
         If rs.EOF = False Then
             short.TryParse(rs("SUM_FOREIGN_MALES").Value.ToString, Grand_total_foreign_males)
         End If
@@ -107,7 +116,9 @@ Module AuditRoutines
         rs.Open("SELECT SUM(Quantity) AS [SUM_FOREIGN_FEMALES] FROM tbl_Learner_Enrolled_Citizenship " & _
                 "WHERE GenderCD = 2 " & _
                 "AND CitezenshipCD = 2 " & _
-                "AND NatEmis = " & gEmisnumber.ToString, ModDatabaseConnection.cn)
+                "AND NatEmis = " & gEmisnumber.ToString & " " & _
+                "AND CaptureCD = " & gcaptureCD & " " & _
+                "AND DataYear = " & gYear.ToString, ModDatabaseConnection.cn)
         If rs.EOF = False Then
             short.TryParse(rs("SUM_FOREIGN_FEMALES").Value.ToString, Grand_total_foreign_females)
         End If

@@ -127,6 +127,7 @@ Public Class frmEducatorData
                 gridgeneral.Row = 2
                 gridgeneral.RowHidden = False
 
+                gridgeneral.PrinterSettings = pd.PrinterSettings
                 'Set Printing Orientation to Landscape
                 gridgeneral.PrintOrientation = FPSpread.PrintOrientationConstants.PrintOrientationLandscape
                 ' The sheet is printed in landscape so that the full grid width fits on the page.
@@ -148,8 +149,6 @@ Public Class frmEducatorData
     End Sub
 
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
-        cmdSave.BackColor = System.Drawing.SystemColors.Control
-
         Try
             'Validate - ID or passport number
             Dim VID, Vpassport, VcountryofCitizen, VCitizen, Vgender, Vrace
@@ -260,8 +259,8 @@ Public Class frmEducatorData
                 Exit Sub
             End If
 
-            'Save Educator Data
-            SaveEducatorInformation(Vedid)
+            'Save Educator Data; training follows only once the educator row is saved
+            If Not SaveEducatorInformation(Vedid) Then Exit Sub
             Savetraining(Vedid)
 
             ' After a save the form switches to Edit, so the next Save updates this educator's row
@@ -290,15 +289,24 @@ Public Class frmEducatorData
 
             If dlgPrint.ShowDialog = Windows.Forms.DialogResult.OK Then
 
-                'Save EMIS and Table name to print on grid.
+                'Save EMIS and Table name to print on grid, and show their rows while printing.
                 gridgeneral.SetText(1, 1, " EMIS NUMBER: " & gEmisnumber & " : EDUCATOR DETAILS")
                 gridgeneral.SetText(1, 2, " Educator Details")
+                gridgeneral.Row = 1
+                gridgeneral.RowHidden = False
+                gridgeneral.Row = 2
+                gridgeneral.RowHidden = False
 
+                gridgeneral.PrinterSettings = pd.PrinterSettings
                 gridgeneral.PrintSheet()
 
-                'Clear EMIS and Table name
-                gridgeneral.SetText(1, 1, "")
-                gridgeneral.SetText(1, 2, "")
+                'Put back the EMIS and Table name that Load set, and hide them again
+                gridgeneral.SetText(1, 1, "EMIS NUMBER: " & gEmisnumber & "")
+                gridgeneral.SetText(1, 2, "EDUCATOR DETAILS")
+                gridgeneral.Row = 1
+                gridgeneral.RowHidden = True
+                gridgeneral.Row = 2
+                gridgeneral.RowHidden = True
 
             ElseIf dlg = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
@@ -310,7 +318,7 @@ Public Class frmEducatorData
 
     End Sub
 
-    Private Sub SaveEducatorInformation(ByRef Vedid As String)
+    Private Function SaveEducatorInformation(ByRef Vedid As String) As Boolean
         rs = New ADODB.Recordset
 
         Try
@@ -443,12 +451,13 @@ Public Class frmEducatorData
 
             'Save Log
             SaveLogData(g_user, g_usercode, "Educator Data :" & Vedid, gEmisnumber, Now)
+            SaveEducatorInformation = True
 
         Catch myerror As Exception
             ErrorMessage("frmEducatorData", Err.Description, "Save Data Routine", Err.Number)
-            Exit Sub
+            Exit Function
         End Try
-    End Sub
+    End Function
 
     Private Sub getEducatorData(ByRef Vedid As String)
         'check if educator info has been saved
@@ -523,6 +532,7 @@ Public Class frmEducatorData
             gridgeneral.SetText(2, 10, Vedid)
             gridgeneral.SetText(5, 10, Vedid)
         End If
+        rs.Close()
 
     End Function
 
@@ -791,7 +801,7 @@ Public Class frmEducatorData
 
         Catch myerror As Exception
             ErrorMessage("frmEducatorData", Err.Description, "Get Training Data Routine", Err.Number)
-            End
+            Exit Sub
         End Try
     End Sub
 

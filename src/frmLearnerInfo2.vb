@@ -159,6 +159,7 @@ Partial Public Class frmLearnerInfo2
                 gridEnrolment.Row = 2
                 gridEnrolment.RowHidden = False
 
+                gridEnrolment.PrinterSettings = doc.PrinterSettings
                 gridEnrolment.PrintSheet()
                 gridEnrolment.Row = 1
                 gridEnrolment.RowHidden = True
@@ -377,10 +378,11 @@ Partial Public Class frmLearnerInfo2
 					End If
 				Next A
 			Next GenCD
-            cmdSave.BackColor = System.Drawing.SystemColors.Control
-            SaveLogData(g_user, g_usercode, "tbl_Learner_Enrolled", gEmisnumber, Now)
-            SaveLogData(g_user, g_usercode, "tbl_Levels_Offered", gEmisnumber, Now)
+            SaveLogData(g_user, g_usercode, "tbl_Learner_Enrolled_Citizenship", gEmisnumber, Now)
         Catch myerror As Exception
+            ' SaveEnrolment clears the yellow after its own save; a failed citizenship save marks the
+            ' page unsaved again.
+            cmdSave.BackColor = System.Drawing.Color.Yellow
 			ErrorMessage("frmLearnerInfo2", Err.Description, "Save Enrolment Data Routine", Err.Number)
 		End Try
 	End Sub

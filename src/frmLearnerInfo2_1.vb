@@ -107,6 +107,7 @@ Public Class frmLearnerInfo2_1
             gridRace.Row = 2
             gridRace.RowHidden = False
 
+            gridRace.PrinterSettings = PrintDoc.PrinterSettings
             gridRace.PrintSheet()
 
             gridRace.Row = 1
@@ -203,12 +204,13 @@ SaveRace_Error:
             ' GenderCD 1 lands in column 6, and RaceCD 5 with GenderCD 2 lands in column 15.
             c = CShort((2 * Val(rs.Fields("RaceCD").Value) + Val(rs.Fields("Gendercd").Value) + 3))
             ' A null or "0" quantity leaves the cell blank, so a saved zero comes back empty.
-            If IsDBNull(rs.Fields("Quantity")) Or rs.Fields("Quantity").Value.ToString().Trim() = "0" Then
+            If IsDBNull(rs.Fields("Quantity").Value) Or rs.Fields("Quantity").Value.ToString().Trim() = "0" Then
             Else
                 gridRace.SetText(g, c, rs.Fields("Quantity").Value)
             End If
             rs.MoveNext()
         End While
+        rs.Close()
         On Error GoTo 0
         Exit Sub
 

@@ -42,7 +42,6 @@ Public Class frmLearnerInfo3
         ' Counts are saved only when every level total matches the male figures from Question 2.3.
         ' A mismatch saves nothing.
         If Audit() Then
-            closeApplicationFlag = False
             SaveAge()
             ''''''''''if they don't match then
         Else
@@ -99,6 +98,7 @@ Public Class frmLearnerInfo3
                 gridAge.RowHidden = False
                 gridAge.Row = 2
                 gridAge.RowHidden = False
+                gridAge.PrinterSettings = doc.PrinterSettings
                 gridAge.PrintSheet()
                 gridAge.Row = 1
                 gridAge.RowHidden = True
@@ -217,7 +217,7 @@ Public Class frmLearnerInfo3
                 'UPGRADE_WARNING: Couldn't resolve default property of object rs.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 vtotal = rs.Fields("Age").Value - 8
                 '  val () returns 0 if the field value is not a number
-                If Not IsDBNull(rs.Fields("Quantity")) Then
+                If Not IsDBNull(rs.Fields("Quantity").Value) Then
                     ' A zero quantity is left blank rather than written as 0.
                     If Val(rs.Fields("Quantity").Value) <> 0 Then
                         gridAge.SetText(vRow, vtotal, rs.Fields("Quantity").Value)

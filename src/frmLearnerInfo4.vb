@@ -28,8 +28,6 @@ Public Class frmLearnerInfo4
         gridAge.RowHidden = True
     End Sub
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
-        closeApplicationFlag = False
-
         If Not Audit() Then
             Dim Msg As String
             Msg = "THE TOTALS FOR TABLE 3.2.2 MUST EQUAL THE TOTAL OF FEMALES IN ROW 2.3.2 IN TABLE 2.3"
@@ -149,6 +147,7 @@ Public Class frmLearnerInfo4
                 gridAge.RowHidden = False
                 gridAge.Row = 2
                 gridAge.RowHidden = False
+                gridAge.PrinterSettings = Doc.PrinterSettings
                 gridAge.PrintSheet()
                 gridAge.Row = 1
                 gridAge.RowHidden = True
@@ -229,7 +228,7 @@ Public Class frmLearnerInfo4
                 ' This is the reverse of the mapping in SaveAge: column = LevelCD + 1 and row =
                 ' Age - 8. A stored Age of 15 lands on row 7.
                 n = rs.Fields("Age").Value - 8
-                If Not IsDBNull(rs.Fields("Quantity")) Then
+                If Not IsDBNull(rs.Fields("Quantity").Value) Then
                     ' Zero quantities are not written back, so those cells stay blank.
                     If Val(rs.Fields("Quantity").Value) <> 0 Then
 

@@ -6,7 +6,7 @@ Partial Public Class frmLearnerInfo6
     Private Sub frmLearnerInfo6_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         ' This flag stays True only while no button is navigating, so closing the window itself
-        ' ends the whole application in FormClosing; every button clears it before it closes or
+        ' ends the whole application in FormClosing; every navigation button clears it before it
         ' disposes the form.
         closeApplicationFlag = True
         Me.Text = gYear.ToString & " CLCs Annual Survey [LEARNER INFORMATION] - (Emis Number = " & CStr(gEmisnumber) & ",  CaptureID = " & gcaptureCD & ")"
@@ -49,9 +49,6 @@ Partial Public Class frmLearnerInfo6
         CloseCon()
     End Sub
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
-        closeApplicationFlag = False
-
-        DeleteRec("tbl_Learner_Language", 10, "")
         DeleteRec("tbl_Learner_Language", 11, "")
 
         'This routine saves the LOLT data
@@ -100,6 +97,7 @@ Partial Public Class frmLearnerInfo6
                 gridHomeLang.RowHidden = False
                 gridHomeLang.Row = 2
                 gridHomeLang.RowHidden = False
+                gridHomeLang.PrinterSettings = pd.PrinterSettings
                 gridHomeLang.PrintSheet()
                 gridHomeLang.Row = 1
                 gridHomeLang.RowHidden = True
@@ -125,7 +123,7 @@ Partial Public Class frmLearnerInfo6
                 'The vCol variable puts the values in the correct column
                 vCol = Val(rs.Fields("languageCd").Value) + 23
                 vRow = rs.Fields("LevelCD").Value + 1
-                If Not IsDBNull(rs.Fields("Quantity")) Or rs.Fields("Quantity").Value.ToString().Trim() <> "0" Then
+                If Not IsDBNull(rs.Fields("Quantity").Value) AndAlso rs.Fields("Quantity").Value.ToString().Trim() <> "0" Then
                     gridHomeLang.SetText(vRow, vCol, rs.Fields("Quantity").Value)
                 End If
                 rs.MoveNext()
@@ -175,8 +173,13 @@ Partial Public Class frmLearnerInfo6
         Dim vQuantity As Object
         Dim vLevelCd As Object
         Dim vSQL As String
+        Dim transactionLevel As Integer = 0
 
         Try
+            ' The stored home language rows are deleted in a transaction, so a refused or failed save
+            ' rolls the delete back and keeps them.
+            transactionLevel = cn.BeginTrans()
+            DeleteRec("tbl_Learner_Language", 10, "")
             For vCol = 6 To 18
                 vLanguageCd = vCol - 5
 
@@ -207,7 +210,7 @@ Partial Public Class frmLearnerInfo6
                     'Display error message if the totals of the slected level and the re-grand total do not balance
                     If vQuantity <> vtotal(vRow - 1) Then
                         UserMessage("Your total in Column " & vLevelCd & " does not balance with the headcount total for this level entered in Question 2.3" & vbNewLine & "You cannot save your data unless your totals balance.")
-
+                        cn.RollbackTrans()
                         Exit Sub
                     End If
 
@@ -231,6 +234,7 @@ Partial Public Class frmLearnerInfo6
                     End If
                 Next vRow
             Next vCol
+            cn.CommitTrans()
 
             cmdSave.BackColor = System.Drawing.SystemColors.Control
 
@@ -238,6 +242,7 @@ Partial Public Class frmLearnerInfo6
             SaveLogData(g_user, g_usercode, "tbl_Learner_language", gEmisnumber, Now)
 
         Catch ex As Exception
+            If transactionLevel > 0 Then cn.RollbackTrans()
             ErrorMessage("frmLearnerInfo5", Err.Description, "SaveNotSNEHomelanguage Routine", Err.Number)
             Exit Sub
         End Try
@@ -256,7 +261,7 @@ Partial Public Class frmLearnerInfo6
                 vRow = rs.Fields("LevelCD").Value + 1
                 vQuantity = vbNullString
 
-                If Not IsDBNull(rs.Fields("Quantity")) Then
+                If Not IsDBNull(rs.Fields("Quantity").Value) Then
                     ' Zero quantities are not written to the grid, so they show as empty cells.
                     If Val(rs.Fields("Quantity").Value) <> 0 Then
                         vQuantity = rs.Fields("Quantity").Value

@@ -43,8 +43,8 @@ Public Class frmLearnerInfo7_new_b4
         closeApplicationFlag = False
         If CheckSaveButton(Me.cmdSave, Me) = True Then
             frmLearnerInfo7.Show()
-            ' The form is disposed rather than hidden, so FormClosed runs CloseCon when moving to
-            ' another page.
+            ' Dispose raises no FormClosed, so CloseCon does not run and the page shown next keeps
+            ' the shared connection open.
             Me.Dispose()
         End If
 
@@ -82,6 +82,7 @@ Public Class frmLearnerInfo7_new_b4
                 gridProgram.RowHidden = False
                 gridProgram.Row = 2
                 gridProgram.RowHidden = False
+                gridProgram.PrinterSettings = pdPrintDoc.PrinterSettings
                 gridProgram.PrintSheet()
                 ' The header rows are hidden again after printing so the on-screen grid matches
                 ' the state set in Load.
@@ -126,11 +127,14 @@ Public Class frmLearnerInfo7_new_b4
         Dim Credit_bearing As Object = Nothing
         Dim Enrolment As Object = Nothing
         Dim rowcount As Short
+        Dim transactionLevel As Integer = 0
 
         Try
 
             ' The save replaces every stored programme for this centre, capture and year. All
-            ' stored rows are deleted first, then each valid grid row is inserted.
+            ' stored rows are deleted first, then each valid grid row is inserted, in one
+            ' transaction, so a refused or failed save rolls back and keeps the stored rows.
+            transactionLevel = cn.BeginTrans()
             Dim deleteParams As Object = New Object() {gEmisnumber, CInt(gcaptureCD), CInt(gYear)}
             CreateCommand("Delete from tbl_LearningProgramme Where NatEMIS = ? and CaptureCD = ? and DataYear = ?").Execute(Nothing, deleteParams)
 
@@ -167,32 +171,37 @@ Public Class frmLearnerInfo7_new_b4
                 If CInt(Enrolment) = 0 Then Enrolment = Nothing
 
                 ' A row with any nonzero number but a blank programme or course name stops the
-                ' save here. Rows 1 to 10 above this one have already been inserted, and the rows
-                ' after it are not.
+                ' save here, and the rows inserted above this one are rolled back with the delete.
                 If (IsNothing(Pname) OrElse CStr(Pname).Trim = "" OrElse IsNothing(Cname) OrElse CStr(Cname).Trim = "") And (Not IsNothing(NQFLevel) Or Not IsNothing(Nqffield) Or Not IsNothing(Credit) Or Not IsNothing(Credit_bearing) Or Not IsNothing(Enrolment)) Then
                     UserMessage("YOU ARE TRYING TO SAVE A RECORD WITH BLANKS IN THE NAME FIELD. PLEASE ENTER THE PROGRAMME NAME AND COURSE NAME BEFORE SAVING")
+                    cn.RollbackTrans()
                     Exit Sub
                 ElseIf (IsNothing(Pname) OrElse CStr(Pname).Trim = "") And (IsNothing(Cname) OrElse CStr(Cname).Trim = "") And (IsNothing(NQFLevel) Or CInt(NQFLevel) = 0) And (IsNothing(Nqffield) Or CInt(Nqffield) = 0) And (IsNothing(Credit) Or CInt(Credit) = 0) And (IsNothing(Credit_bearing) Or CInt(Credit_bearing) = 0) And (IsNothing(Enrolment) Or CInt(Enrolment) = 0) Then
                     '** if the whole row has no entry it will ignore saving the row
 
                 ElseIf IsNothing(NQFLevel) Then
                     UserMessage("YOU NEED TO ENTER A VALUE FOR NQF LEVEL ON ROW " & rowcount - 5)
+                    cn.RollbackTrans()
                     Exit Sub
 
                 ElseIf IsNothing(Nqffield) Then
                     UserMessage("YOU NEED TO ENTER A VALUE FOR NQF FIELD ON ROW " & rowcount - 5)
+                    cn.RollbackTrans()
                     Exit Sub
 
                 ElseIf IsNothing(Credit) Then
                     UserMessage("YOU NEED TO ENTER A VALUE FOR CREDIT ON ROW " & rowcount - 5)
+                    cn.RollbackTrans()
                     Exit Sub
 
                 ElseIf IsNothing(Credit_bearing) Then
                     UserMessage("YOU NEED TO ENTER A VALUE FOR CREDIT BEARING ON ROW " & rowcount - 5)
+                    cn.RollbackTrans()
                     Exit Sub
 
                 ElseIf IsNothing(Enrolment) Then
                     UserMessage("YOU NEED TO ENTER A VALUE FOR ENROLMENT TOTAL ON ROW " & rowcount - 5)
+                    cn.RollbackTrans()
                     Exit Sub
 
                 Else
@@ -205,11 +214,13 @@ Public Class frmLearnerInfo7_new_b4
 
                 End If
             Next
-            SaveLogData(g_user, g_usercode, "tbl_Learner_FirstTime_Enrolment", gEmisnumber, Now)
+            cn.CommitTrans()
+            SaveLogData(g_user, g_usercode, "tbl_LearningProgramme", gEmisnumber, Now)
             cmdSave.BackColor = System.Drawing.SystemColors.Control
 
         Catch ex As Exception
 
+            If transactionLevel > 0 Then cn.RollbackTrans()
             ErrorMessage("frmLearnerInfo7", Err.Description, "SaveFirstTimeEnrolment Routine", Err.Number)
 
         End Try

@@ -325,8 +325,9 @@ ts_Err:
 
         On Error GoTo SaveLogData_Err
 
-        ' The #...# delimiters make vdate an Access date literal.
-        cn.Execute("Insert into DataLogTable(SYear,UserName,USercode,DataTable,Natemis,EntryDate)VALUES('" & gYear & "','" & safesql(vuser) & "'," & vuserId & ",'" & safesql(vtable) & "'," & vemis & ",#" & vdate & "#)")
+        ' The #...# delimiters make vdate an Access date literal, which Access reads month first
+        ' whatever the machine's regional settings.
+        cn.Execute("Insert into DataLogTable(SYear,UserName,USercode,DataTable,Natemis,EntryDate)VALUES('" & gYear & "','" & safesql(vuser) & "'," & vuserId & ",'" & safesql(vtable) & "'," & vemis & ",#" & vdate.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#)")
 
 
 ' Reached on success as well. Any error in the insert is dropped without a message.
@@ -355,6 +356,7 @@ SaveLogData_Err:
                 MaintainSecurity = False
             End If
         End With
+        rs.Close()
 
         ''there must be a record which indicates the level of security for the specific screen
 
@@ -392,8 +394,8 @@ ms_Err:
                 vtotal(ts.Fields("levelCD").Value) = (ts.Fields("total").Value)
                 ts.MoveNext()
             Loop
-            ts.Close()
         End If
+        ts.Close()
     End Sub
 
     Public vtotal(9) As Short

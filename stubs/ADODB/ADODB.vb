@@ -41,6 +41,7 @@ Namespace ADODB
 
     Public Class Connection
         Private Db As SqliteConnection
+        Private Tx As SqliteTransaction
 
         Public Sub Open(connectionString As String)
             Db = New SqliteConnection(connectionString)
@@ -63,6 +64,23 @@ Namespace ADODB
             rs.Load(Me, sql, Nothing)
             Return rs
         End Function
+
+        ' The statements run between BeginTrans and CommitTrans are kept together; RollbackTrans undoes them.
+        ' BeginTrans gives the nesting level, 1.
+        Public Function BeginTrans() As Integer
+            Tx = Opened().BeginTransaction()
+            Return 1
+        End Function
+
+        Public Sub CommitTrans()
+            Tx.Commit()
+            Tx = Nothing
+        End Sub
+
+        Public Sub RollbackTrans()
+            Tx.Rollback()
+            Tx = Nothing
+        End Sub
 
         Private Function Opened() As SqliteConnection
             If State <> ObjectStateEnum.adStateOpen Then Throw New InvalidOperationException("Operation is not allowed when the object is closed.")

@@ -52,6 +52,8 @@ Namespace AxFPSpread
         Public Property PrintMarginTop As Integer
         Public Property PrintMarginLeft As Integer
         Public Property PrintOrientation As FPSpread.PrintOrientationConstants
+        ''' <summary>The printer PrintSheet prints on; Nothing is the default printer.</summary>
+        Public Property PrinterSettings As PrinterSettings
         Public Property OcxState As AxHost.State
 
         Public Event KeyPressEvent(ByVal sender As Object, ByVal e As _DSpreadEvents_KeyPressEvent)
@@ -271,9 +273,10 @@ Namespace AxFPSpread
             RaiseEvent EditChange(Me, New _DSpreadEvents_EditChangeEvent(e.ColumnIndex + 1, e.RowIndex + 1))
         End Sub
 
-        ''' <summary>Prints the visible rows and columns with their texts on the default printer, on one page.</summary>
+        ''' <summary>Prints the visible rows and columns with their texts on one page, on the printer PrinterSettings names.</summary>
         Public Sub PrintSheet()
             Dim doc As New PrintDocument
+            If PrinterSettings IsNot Nothing Then doc.PrinterSettings = PrinterSettings
             doc.DefaultPageSettings.Landscape = (PrintOrientation = FPSpread.PrintOrientationConstants.PrintOrientationLandscape)
             If PrintMarginLeft > 0 Then doc.DefaultPageSettings.Margins.Left = CInt(PrintMarginLeft / 14.4)
             If PrintMarginTop > 0 Then doc.DefaultPageSettings.Margins.Top = CInt(PrintMarginTop / 14.4)

@@ -145,11 +145,14 @@ Public Class EnrolmentPageTests
     End Sub
 
     <Fact>
-    Public Sub Closing_the_male_age_window_itself_ends_the_program()
+    Public Sub Closing_the_male_age_window_itself_even_after_a_save_ends_the_program()
         SeedEnrolment(1, 3, 2)
         Dim menu = Open(Pages.frmSelectSchool)
         Dim page = Open(Pages.frmLearnerInfo3)
         Assert.True(closeApplicationFlag)
+        TypeInto(page.gridAge, 2, 7, "3")
+        page.cmdSave.PerformClick()
+        Assert.Empty(Dialogs.Messages)
 
         page.Close()
         Assert.True(menu.IsDisposed)

@@ -136,4 +136,17 @@ Public Class MenuAndNavigationTests
         Next
         Assert.Contains("EMIS NUMBER: " & Emis, text)
     End Sub
+
+    ''' <summary>Chooses the second PDF queue, PDF2, that .ci/run adds beside the default one.</summary>
+    <Fact>
+    Public Sub Print_Page_prints_to_the_printer_chosen_in_the_print_dialog()
+        Dim jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o PDF2") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd().Split(ChrW(10)).Count(Function(l) l.Trim() <> "")
+        Dim before As Integer = jobs()
+        SeedEnrolment(1, 3, 2)
+        Dialogs.Printer = "PDF2"
+        Open(Pages.frmLearnerInfo2_1).cmdPrintPage.PerformClick()
+        Assert.Equal(1, Dialogs.PrintDialogs)
+        Assert.Empty(Dialogs.Messages)
+        Assert.Equal(before + 1, jobs())
+    End Sub
 End Class

@@ -73,7 +73,7 @@ Public Class RoutineTests
     End Sub
 
     <Fact>
-    Public Sub SetTotals_2p3_adds_grand_totals_over_all_captures_and_years_and_levels_for_the_current_one()
+    Public Sub SetTotals_2p3_adds_grand_and_level_totals_for_the_current_capture_and_year()
         SeedEnrolment(1, 10, 20)
         SeedEnrolment(5, 3, 4)
         SeedEnrolment(8, 2, 1)
@@ -84,12 +84,14 @@ Public Class RoutineTests
             Dim v() As String = row.Split(","c)
             cn.Execute("INSERT INTO tbl_Learner_Enrolled_Citizenship VALUES (" & Emis & ",3,1," & v(0) & ",1," & v(2) & ",2016," & v(1) & ")")
         Next
+        cn.Execute("INSERT INTO tbl_Learner_Enrolled_Citizenship VALUES (" & Emis & ",3,1,1,1,40,2015,1)")
+        cn.Execute("INSERT INTO tbl_Learner_Enrolled_Citizenship VALUES (" & Emis & ",3,2,2,1,30,2016,2)")
         L2M = 99
 
         SetTotals_2p3()
 
-        Assert.Equal(Of Short)(115, Grand_total_males)
-        Assert.Equal(Of Short)(75, Grand_total_females)
+        Assert.Equal(Of Short)(15, Grand_total_males)
+        Assert.Equal(Of Short)(25, Grand_total_females)
         Assert.Equal({6S, 5S, 3S, 2S}, {Grand_total_local_males, Grand_total_local_females, Grand_total_foreign_males, Grand_total_foreign_females})
         Assert.Equal({10, 20, 0, 3, 4, 2, 1}, {L1M, L1F, L2M, G10M, G10F, SDM, SDF})
     End Sub
@@ -139,9 +141,18 @@ Public Class RoutineTests
     Public Sub SaveLogData_writes_one_log_row_per_call()
         SaveLogData("o'brien", 4, "tbl_Learner_Race", Emis, New DateTime(2016, 3, 21, 14, 30, 0))
         SaveLogData("tester", 0, "tbl_AnnexureA", Emis, DateTime.Now)
+        ' A machine that writes the day first still logs the right date.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            SaveLogData("tester", 0, "tbl_Learner_Language", Emis, New DateTime(2016, 3, 4, 9, 5, 0))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
 
-        Assert.Equal(2L, CLng(Scalar("SELECT count(*) FROM DataLogTable")))
+        Assert.Equal(3L, CLng(Scalar("SELECT count(*) FROM DataLogTable")))
         Assert.Equal("2016|o'brien|4|500100200|2016-03-21 14:30:00",
                      CStr(Scalar("SELECT SYear || '|' || UserName || '|' || USercode || '|' || Natemis || '|' || EntryDate FROM DataLogTable WHERE DataTable = 'tbl_Learner_Race'")))
+        Assert.Equal("2016-03-04 09:05:00", CStr(Scalar("SELECT '' || EntryDate FROM DataLogTable WHERE DataTable = 'tbl_Learner_Language'")))
     End Sub
 End Class

@@ -31,6 +31,7 @@ Public Class SurveyPageTests
         SeedEnrolment(2, 1, 1)
         cn.Execute("INSERT INTO tbl_Learner_Language VALUES (" & Emis & ",1,3,2,1,1,0,5,2016)")  ' home language 2, level 1
         cn.Execute("INSERT INTO tbl_Learner_Language VALUES (" & Emis & ",1,3,3,2,2,0,2,2016)")  ' LOLT 3, level 2
+        Dim menu = Open(Pages.frmSelectSchool)
         Dim page As frmLearnerInfo6 = Open(Pages.frmLearnerInfo6)
         Dim grid As AxvaSpread = page.gridHomeLang
         Assert.Equal(5.0, At(grid, 2, 7))
@@ -40,7 +41,8 @@ Public Class SurveyPageTests
         Assert.Equal(Color.Yellow, page.cmdSave.BackColor)
         Assert.Contains("Column AET Level 2 does not balance", SaveAndMessage(page.cmdSave))
         Assert.Equal(2, Count("tbl_Learner_Language", "LanguageTypeCD = 2"))
-        Assert.Equal(0, Count("tbl_Learner_Language", "LanguageTypeCD = 1 AND Quantity > 0"))
+        Assert.Equal(1, Count("tbl_Learner_Language", "LanguageTypeCD = 1"))
+        Assert.Equal(1, Count("tbl_Learner_Language", "LanguageTypeCD = 1 AND LanguageCD = 2 AND LevelCD = 1 AND Quantity = 5"))
         Assert.Equal(Color.Yellow, page.cmdSave.BackColor)
 
         TypeInto(grid, 3, 10, "2")
@@ -49,6 +51,10 @@ Public Class SurveyPageTests
         Assert.Equal(1, Count("tbl_Learner_Language", "LanguageTypeCD = 1 AND LanguageCD = 2 AND LevelCD = 1 AND Quantity = 5"))
         Assert.Equal(1, Count("tbl_Learner_Language", "LanguageTypeCD = 1 AND LanguageCD = 5 AND LevelCD = 2 AND Quantity = 2"))
         Assert.NotEqual(Color.Yellow, page.cmdSave.BackColor)
+
+        ' Closing the window itself after a save still ends the program.
+        page.Close()
+        Assert.True(menu.IsDisposed)
     End Sub
 
     ' --- J7 -----------------------------------------------------------------------------------------
@@ -72,10 +78,14 @@ Public Class SurveyPageTests
 
     <Fact>
     Public Sub Programmes_save_refuses_a_row_without_names_or_with_a_missing_number_naming_the_row()
+        cn.Execute("INSERT INTO tbl_LearningProgramme VALUES (" & Emis & ",3,1,'Old','Reading',1,2,2016,10,1,25)")
         Dim page As frmLearnerInfo7_new_b4 = Open(Pages.frmLearnerInfo7_new_b4)
         Dim grid As AxvaSpread = page.gridProgram
         TypeCells(grid, "2,6,Literacy", "5,6,Reading", "8,6,1", "9,6,2", "10,6,10", "11,6,1", "12,6,25", "12,7,5")
         Assert.Contains("BLANKS IN THE NAME FIELD", SaveAndMessage(page.cmdSave))
+        ' A refused save leaves the stored programmes as they were.
+        Assert.Equal(1, Count("tbl_LearningProgramme", "ProgramName = 'Old'"))
+        Assert.Equal(1, Count("tbl_LearningProgramme", "1 = 1"))
         TypeCells(grid, "2,7,Numeracy", "5,7,Counting")
         Assert.Equal("YOU NEED TO ENTER A VALUE FOR NQF LEVEL ON ROW 2", SaveAndMessage(page.cmdSave))
         TypeInto(grid, 8, 7, "2")
@@ -90,6 +100,7 @@ Public Class SurveyPageTests
         TypeInto(grid, 12, 7, "5")
         Assert.Equal("", SaveAndMessage(page.cmdSave))
         Assert.Equal(2, Count("tbl_LearningProgramme", "NatEMIS = " & Emis))
+        Assert.Equal(0, Count("tbl_LearningProgramme", "ProgramName = 'Old'"))
     End Sub
 
     ' --- J8 -----------------------------------------------------------------------------------------
@@ -162,6 +173,8 @@ Public Class SurveyPageTests
         grid.Col = 7 : grid.Row = 18
         Assert.Equal(Color.White, grid.BackColor)
         Assert.Equal(0, Count("tbl_educator_information", "1 = 1"))
+        ' Nothing was saved, so Save keeps its yellow and leaving the page asks first.
+        Assert.Equal(Color.Yellow, page.cmdSave.BackColor)
     End Sub
 
     <Fact>

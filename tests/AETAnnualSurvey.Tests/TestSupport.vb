@@ -89,13 +89,14 @@ End Class
 
 ''' <summary>
 ''' Answers the modal message boxes (recording their texts) with the queued button texts, "OK" or the
-''' first button when none is queued, and accepts every print dialog.
+''' first button when none is queued, and accepts every print dialog, on the printer named in Printer when set.
 ''' </summary>
 Public Class DialogAnswerer
     Implements IDisposable
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Answers As New Queue(Of String)
     Public PrintDialogs As Integer
+    Public Printer As String
     Private WithEvents Ticker As New Timer With {.Interval = 50, .Enabled = True}
 
     Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
@@ -109,10 +110,15 @@ Public Class DialogAnswerer
                 chosen.PerformClick()
             ElseIf f.Modal AndAlso f.AcceptButton IsNot Nothing Then
                 PrintDialogs += 1
+                If Printer IsNot Nothing Then Descendants(f).OfType(Of ComboBox)().Single().SelectedItem = Printer
                 CType(f.AcceptButton, Button).PerformClick()
             End If
         Next
     End Sub
+
+    Private Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Ticker.Dispose()
