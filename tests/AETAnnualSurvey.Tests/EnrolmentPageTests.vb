@@ -1,7 +1,7 @@
 Option Strict Off
 Imports AxFPSpread
 
-''' <summary>The enrolment pages: 2.3/2.4 (J2), 3.1 race (J3), 3.2.1 and 3.2.2 age (J4, J5).</summary>
+''' <summary>The enrolment pages: 2.3/2.4, 3.1 race, 3.2.1 and 3.2.2 age.</summary>
 Public Class EnrolmentPageTests
     Inherits ProgramTest
 

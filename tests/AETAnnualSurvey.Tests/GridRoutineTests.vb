@@ -2,7 +2,7 @@ Option Strict Off
 Imports System.Threading
 Imports AxFPSpread
 
-''' <summary>The grid and form routines offered to callers (jobs.md R7-R10).</summary>
+''' <summary>The grid and form routines offered to callers.</summary>
 Public Class GridRoutineTests
     Inherits ProgramTest
 

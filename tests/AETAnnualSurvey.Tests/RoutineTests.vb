@@ -1,6 +1,6 @@
 Option Strict Off
 
-''' <summary>The database routines offered to callers (jobs.md R1-R6).</summary>
+''' <summary>The database routines offered to callers.</summary>
 Public Class RoutineTests
     Inherits ProgramTest
 

@@ -1,7 +1,7 @@
 Option Strict Off
 Imports AxFPSpread
 
-''' <summary>Pages J6-J9: home language and LOLT, learning programmes, Annexure A, educators.</summary>
+''' <summary>The pages of home language and LOLT, learning programmes, Annexure A and educators.</summary>
 Public Class SurveyPageTests
     Inherits ProgramTest
 
@@ -23,7 +23,7 @@ Public Class SurveyPageTests
         Return If(Dialogs.Messages.Count > before, Dialogs.Messages.Last(), "")
     End Function
 
-    ' --- J6 -----------------------------------------------------------------------------------------
+    ' --- Home language and LOLT ---------------------------------------------------------------------
 
     <Fact>
     Public Sub HomeLanguage_loads_both_blocks_saves_LOLT_and_refuses_home_language_until_levels_balance()
@@ -57,7 +57,7 @@ Public Class SurveyPageTests
         Assert.True(menu.IsDisposed)
     End Sub
 
-    ' --- J7 -----------------------------------------------------------------------------------------
+    ' --- Learning programmes ------------------------------------------------------------------------
 
     <Fact>
     Public Sub Programmes_save_replaces_the_rows_and_reload_shows_them()
@@ -103,7 +103,7 @@ Public Class SurveyPageTests
         Assert.Equal(0, Count("tbl_LearningProgramme", "ProgramName = 'Old'"))
     End Sub
 
-    ' --- J8 -----------------------------------------------------------------------------------------
+    ' --- Annexure A ---------------------------------------------------------------------------------
 
     <Fact>
     Public Sub AnnexureA_total_follows_edits_and_save_needs_it_to_equal_enrolment_then_replaces_codes_181_to_184()
@@ -129,7 +129,7 @@ Public Class SurveyPageTests
         Assert.NotEqual(Color.Yellow, page.cmdSave.BackColor)
     End Sub
 
-    ' --- J9 -----------------------------------------------------------------------------------------
+    ' --- Educators ----------------------------------------------------------------------------------
 
     Private Const IdNo As String = "7501015800081"
 
