@@ -163,8 +163,5 @@ Partial Class frmLearnerInfo3
 	Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
 	Friend WithEvents gridAge As AxFPSpread.AxvaSpread
 	Friend WithEvents Label4 As System.Windows.Forms.Label
-	'UPGRADE_WARNING: Event frmLearnerInfo3.Load may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
-	'UPGRADE_WARNING: Event frmLearnerInfo3.FormClosing may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
-	'UPGRADE_WARNING: Event cmdNext.Click may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
 #End Region
 End Class

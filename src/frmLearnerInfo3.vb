@@ -10,18 +10,13 @@ Public Class frmLearnerInfo3
     ''' </summary>
     Private Sub frmLearnerInfo3_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
-        'UPGRADE_WARNING: Couldn't resolve default property of object closeApplicationFlag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         closeApplicationFlag = True
         ' Called before the totals are loaded, so GetAge writes into a grid that is already set
         ' up.
         EnumerateYearAge(gridAge, 7, 1, 11)
         Me.Left = (Screen.PrimaryScreen.WorkingArea.Width - Me.Width) / 2
         Me.Top = (Screen.PrimaryScreen.WorkingArea.Height - Me.Height) / 2
-        'UPGRADE_WARNING: Couldn't resolve default property of object gYear. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        'UPGRADE_WARNING: Couldn't resolve default property of object gEmisnumber. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        'UPGRADE_WARNING: Couldn't resolve default property of object gcaptureCD. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         Me.Text = "" & gYear & " CLCs Annual Survey [LEARNER INFORMATION]" & " - " & "(Emis Number = " & gEmisnumber & ", " & " CaptureID = " & gcaptureCD & ")"
-        'UPGRADE_WARNING: Couldn't resolve default property of object gEmisnumber. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         gridAge.SetText(1, 1, "EMIS NUMBER: " & gEmisnumber) 'lng_rows,lng_cols 
         gridAge.SetText(1, 2, "Learner Information")
         gridAge.SetText(1, 45, "<=1963")
@@ -53,7 +48,6 @@ Public Class frmLearnerInfo3
     End Sub
 
     Private Sub cmdNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNext.Click
-        'UPGRADE_WARNING: Couldn't resolve default property of object closeApplicationFlag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         closeApplicationFlag = False
         If CheckSaveButton(Me.cmdSave, Me) = True Then
             Call Dispose()
@@ -63,7 +57,6 @@ Public Class frmLearnerInfo3
     End Sub
 
     Private Sub cmdPrevious_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPrevious.Click
-        'UPGRADE_WARNING: Couldn't resolve default property of object closeApplicationFlag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         closeApplicationFlag = False
         If CheckSaveButton(Me.cmdSave, Me) = True Then
             Call Dispose()
@@ -72,7 +65,6 @@ Public Class frmLearnerInfo3
     End Sub
 
     Private Sub cmdMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdMenu.Click
-        'UPGRADE_WARNING: Couldn't resolve default property of object closeApplicationFlag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         closeApplicationFlag = False
         ' Unlike Next and Previous, the menu form is shown before this one is disposed.
         If CheckSaveButton(Me.cmdSave, Me) = True Then
@@ -134,8 +126,6 @@ Public Class frmLearnerInfo3
         Try
 
             ''''''''First delete what is already there
-            'UPGRADE_WARNING: Couldn't resolve default property of object gcaptureCD. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            'UPGRADE_WARNING: Couldn't resolve default property of object gYear. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             cn.Execute("Delete from tbl_Learner_AgeEnrolment Where LSEN_YN = 0 and GenderCD = 1 and NatEMIS = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear)
             ' Age indexes 7 to 47 only. Index 48 holds the level totals that Audit reads, and it
             ' is never stored.
@@ -170,9 +160,6 @@ Public Class frmLearnerInfo3
                     ' GetText leaves vStd as Nothing for an empty cell, so no row is inserted for
                     ' it.
                     If Not vStd Is Nothing Then
-                        'UPGRADE_WARNING: Couldn't resolve default property of object gProvCD. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                        'UPGRADE_WARNING: Couldn't resolve default property of object gcaptureCD. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                        'UPGRADE_WARNING: Couldn't resolve default property of object gYear. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                         Dim cmdInsert As New ADODB.Command
                         cmdInsert.ActiveConnection = cn
                         cmdInsert.CommandText = "INSERT INTO tbl_Learner_AgeEnrolment(NatEMIS,CaptureCD,ProvinceCD,Age,levelCD,GenderCD,LSEN_YN,Quantity,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & TotalStd & "," & vGrade & ",1,0,?," & gYear & ")"
@@ -182,7 +169,6 @@ Public Class frmLearnerInfo3
 
                 Next
             Next
-            'UPGRADE_WARNING: Couldn't resolve default property of object cmdSave.BackColor. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             cmdSave.BackColor = System.Drawing.SystemColors.Control
             SaveLogData(g_user, g_usercode, "tbl_Learner_AgeEnrolment", gEmisnumber, Now)
 
@@ -212,9 +198,7 @@ Public Class frmLearnerInfo3
             Do While Not rs.EOF
                 vCol = Trim(rs.Fields("Gendercd").Value)
                 vAge = Trim(rs.Fields("LevelCD").Value)
-                'UPGRADE_WARNING: Couldn't resolve default property of object rs.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 vRow = rs.Fields("LevelCD").Value + 1
-                'UPGRADE_WARNING: Couldn't resolve default property of object rs.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 vtotal = rs.Fields("Age").Value - 8
                 '  val () returns 0 if the field value is not a number
                 If Not IsDBNull(rs.Fields("Quantity").Value) Then
@@ -282,7 +266,6 @@ Public Class frmLearnerInfo3
 
 
     Private Sub gridAge_KeyPressEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxFPSpread._DSpreadEvents_KeyPressEvent) Handles gridAge.KeyPressEvent
-        'UPGRADE_WARNING: Couldn't resolve default property of object cmdSave.BackColor. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         Me.cmdSave.BackColor = System.Drawing.Color.Yellow
     End Sub
 
@@ -358,7 +341,6 @@ Public Class frmLearnerInfo3
     ''' closeApplicationFlag first.
     ''' </summary>
     Private Sub frmLearnerInfo3_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        'UPGRADE_WARNING: Couldn't resolve default property of object closeApplicationFlag. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         If closeApplicationFlag Then
             closeApplicationFlag = False
             Application.Exit()
