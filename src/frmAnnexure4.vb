@@ -54,9 +54,7 @@ Public Class frmAnnexure4
         Dim QTY As String
         Dim DeleteQuery As String
 
-        Dim NatCode As Integer
         Dim y As Integer
-        Dim Vbuint As Integer
 
         OpenCon()
         ' Codes above 180 belong to this screen and codes up to 180 to other pages, so this delete
@@ -66,7 +64,6 @@ Public Class frmAnnexure4
         QTY = ""
         x = 0
         y = 0
-        NatCode = 0
         OKtoSAVE = 4
         Do
             grid.row = OKtoSAVE
@@ -84,8 +81,7 @@ Public Class frmAnnexure4
                 CloseCon()
             End If
             OKtoSAVE = OKtoSAVE + 1
-            Vbuint = 7
-            If OKtoSAVE > Vbuint Then
+            If OKtoSAVE > 7 Then
                 Exit Sub
             End If
         Loop

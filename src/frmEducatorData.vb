@@ -151,7 +151,7 @@ Public Class frmEducatorData
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Try
             'Validate - ID or passport number
-            Dim VID, Vpassport, VcountryofCitizen, VCitizen, Vgender, Vrace
+            Dim VID, VcountryofCitizen, VCitizen
             VID = Nothing
             VCitizen = Nothing
             VcountryofCitizen = Nothing
@@ -335,7 +335,7 @@ Public Class frmEducatorData
             rs.Fields("idnumber").Value = Vedid
             rs.Fields("ProvinceCD").Value = gProvCD
 
-            Dim mySchoolCDX, mySchoolCD
+            Dim mySchoolCDX
 
             mySchoolCDX = Nothing
             gridgeneral.GetText(9, 3, mySchoolCDX)

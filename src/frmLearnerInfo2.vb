@@ -43,7 +43,6 @@ Partial Public Class frmLearnerInfo2
         Dim A As Short
         Dim betweento As Object
         Dim Answer As Object
-        Dim answer1 As Object
         Dim Msg As String
 
         closeApplicationFlag = False
@@ -55,7 +54,6 @@ Partial Public Class frmLearnerInfo2
             Try
                 'CHECK THAT THERE IS ENROLLMENT DATA FOR THE GRADES
                 For A = 2 To 9
-                    answer1 = Nothing
                     Answer = Nothing
                     betweento = Nothing
                     ' Columns 2 to 5 name AET Level 1 to 4, columns 6 to 8 name NSC Grade 10 to

@@ -29,7 +29,7 @@ Public Class frmLearnerInfo2_1
             If vtotal(j) = 0 Then
                 gridRace.Col = j + 2
                 gridRace.Lock = True
-                gridRace.BackColor = Color.FromArgb(CType(223, Byte), CType(223, Byte), CType(223, Byte))
+                gridRace.BackColor = GetDefaultBackColor()
                 ClearLockedColumns(gridRace, 6, gridRace.Col, 16, gridRace.Col)
             End If
         Next j

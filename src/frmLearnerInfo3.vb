@@ -40,8 +40,7 @@ Public Class frmLearnerInfo3
             SaveAge()
             ''''''''''if they don't match then
         Else
-            Dim argstrMessage_3 As String = "THE TOTALS FOR TABLE 3.2.1 MUST EQUAL THE TOTAL OF MALES IN ROW 2.3.1 IN TABLE 2.3"
-            UserMessage(argstrMessage_3)
+            UserMessage("THE TOTALS FOR TABLE 3.2.1 MUST EQUAL THE TOTAL OF MALES IN ROW 2.3.1 IN TABLE 2.3")
             Exit Sub
         End If
 
@@ -104,9 +103,7 @@ Public Class frmLearnerInfo3
                 Exit Sub
             End If
         Catch ex As Exception
-            Dim strModule_2 As String = "frmLearnerInfo3"
-            Dim strRoutine_2 As String = "Print Routine"
-            ErrorMessage(strModule_2, Err.Description, strRoutine_2, Err.Number)
+            ErrorMessage("frmLearnerInfo3", Err.Description, "Print Routine", Err.Number)
         End Try
     End Sub
 
@@ -120,7 +117,6 @@ Public Class frmLearnerInfo3
         Dim row As Short
         Dim vStd As Object
         Dim TotalStd As Object
-        Dim vSex As Object
         Dim vGrade As Object
         '''''''''''''''''''''
         Try
@@ -137,24 +133,6 @@ Public Class frmLearnerInfo3
                 ' total and is not stored.
                 For row = 2 To 9
                     vStd = Nothing
-                    Select Case row
-                        Case 2
-                            vSex = 1
-                        Case 3
-                            vSex = 1
-                        Case 4
-                            vSex = 1
-                        Case 5
-                            vSex = 1
-                        Case 6
-                            vSex = 1
-                        Case 7
-                            vSex = 1
-                        Case 8
-                            vSex = 1
-                        Case 9
-                            vSex = 1
-                    End Select
                     vGrade = row - 1
                     gridAge.GetText((row), (col), vStd)
                     ' GetText leaves vStd as Nothing for an empty cell, so no row is inserted for
@@ -173,9 +151,7 @@ Public Class frmLearnerInfo3
             SaveLogData(g_user, g_usercode, "tbl_Learner_AgeEnrolment", gEmisnumber, Now)
 
         Catch ex As Exception
-            Dim strModule_6 As String = "frmLearnerInfo3"
-            Dim strRoutine_6 As String = "SaveAgeNotSNEMale Routine"
-            ErrorMessage(strModule_6, Err.Description, strRoutine_6, Err.Number)
+            ErrorMessage("frmLearnerInfo3", Err.Description, "SaveAgeNotSNEMale Routine", Err.Number)
             Exit Sub
         End Try
 
@@ -185,9 +161,7 @@ Public Class frmLearnerInfo3
     ''' Loads saved counts back into the grid, using the inverse of the mapping in SaveAge.
     ''' </summary>
     Private Sub GetAge()
-        Dim vAge As Object
         Dim vRow As Short
-        Dim vCol As Short
         ' This local hides the form-level vtotal array. Inside GetAge, vtotal is the age index,
         ' not the level flags.
         Dim vtotal As Short
@@ -196,8 +170,6 @@ Public Class frmLearnerInfo3
             rs = New ADODB.Recordset
             rs.Open("SELECT * from tbl_Learner_AgeEnrolment Where LSEN_YN = 0 and GenderCD = 1 and NatEMIS = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear, cn)
             Do While Not rs.EOF
-                vCol = Trim(rs.Fields("Gendercd").Value)
-                vAge = Trim(rs.Fields("LevelCD").Value)
                 vRow = rs.Fields("LevelCD").Value + 1
                 vtotal = rs.Fields("Age").Value - 8
                 '  val () returns 0 if the field value is not a number
@@ -212,9 +184,7 @@ Public Class frmLearnerInfo3
             rs.Close()
 
         Catch ex As Exception
-            Dim strModule_7 As String = "frmLearnerInfo3"
-            Dim strRoutine_7 As String = "Load Data Routine"
-            ErrorMessage(strModule_7, Err.Description, strRoutine_7, Err.Number)
+            ErrorMessage("frmLearnerInfo3", Err.Description, "Load Data Routine", Err.Number)
             Exit Sub
         End Try
     End Sub

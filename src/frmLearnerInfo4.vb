@@ -175,17 +175,12 @@ Public Class frmLearnerInfo4
 
             Dim r As Object
             Dim c As Object
-            Dim lc As Object
             ' Grid rows 7 to 47 hold ages, with Age = row + 8. Columns 2 to 9 hold levels, with
             ' levelCD = column - 1. For example, row 7, column 2 is stored as Age 15, levelCD 1.
             For b = 7 To 47
                 r = b + 8
                 For a = 2 To 9
                     c = Nothing
-                    Select Case a
-                        Case 2 To 9
-                            lc = 2
-                    End Select
                     Dim levelCD As Object = a - 1
                     gridAge.GetText(a, b, c)
                     If (c) IsNot Nothing Then
@@ -211,8 +206,6 @@ Public Class frmLearnerInfo4
 
     Private Sub GetAge()
         Dim levelCD As Short
-        Dim lCD As Object
-        Dim gCD As Short
         Dim n As Short
         Try
 
@@ -222,8 +215,6 @@ Public Class frmLearnerInfo4
 
             While Not rs.EOF
 
-                gCD = VB.Trim(rs.Fields("Gendercd").Value)
-                lCD = VB.Trim(rs.Fields("LevelCD").Value)
                 levelCD = rs.Fields("LevelCD").Value + 1
                 ' This is the reverse of the mapping in SaveAge: column = LevelCD + 1 and row =
                 ' Age - 8. A stored Age of 15 lands on row 7.

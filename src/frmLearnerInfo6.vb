@@ -9,9 +9,9 @@ Partial Public Class frmLearnerInfo6
         ' ends the whole application in FormClosing; every navigation button clears it before it
         ' disposes the form.
         closeApplicationFlag = True
-        Me.Text = gYear.ToString & " CLCs Annual Survey [LEARNER INFORMATION] - (Emis Number = " & CStr(gEmisnumber) & ",  CaptureID = " & gcaptureCD & ")"
+        Me.Text = gYear.ToString & " CLCs Annual Survey [LEARNER INFORMATION] - (Emis Number = " & gEmisnumber & ",  CaptureID = " & gcaptureCD & ")"
 
-        gridHomeLang.SetText(1, 1, "EMIS NUMBER: " & CStr(gEmisnumber))
+        gridHomeLang.SetText(1, 1, "EMIS NUMBER: " & gEmisnumber)
         gridHomeLang.SetText(1, 2, "Learner Information")
 
         OpenCon()
@@ -117,7 +117,7 @@ Partial Public Class frmLearnerInfo6
 
         Try
             rs = New ADODB.Recordset
-            rs.Open("SELECT * from tbl_Learner_language " & "Where languageTypecd = 2 and CaptureCD = " & gcaptureCD & " and LSEN_YN = 0 and NatEMIS = " & CStr(gEmisnumber) & " and DataYear =" & gYear, cn)
+            rs.Open("SELECT * from tbl_Learner_language " & "Where languageTypecd = 2 and CaptureCD = " & gcaptureCD & " and LSEN_YN = 0 and NatEMIS = " & gEmisnumber & " and DataYear =" & gYear, cn)
 
             Do Until rs.EOF
                 'The vCol variable puts the values in the correct column
@@ -253,7 +253,7 @@ Partial Public Class frmLearnerInfo6
 
         Try
             rs = New ADODB.Recordset
-            rs.Open("SELECT * from tbl_Learner_language " & "Where languagetypecd = 1  and CaptureCD = " & gcaptureCD & " and LSEN_YN = 0 and NatEMIS = " & CStr(gEmisnumber) & " and DataYear =" & gYear, cn)
+            rs.Open("SELECT * from tbl_Learner_language " & "Where languagetypecd = 1  and CaptureCD = " & gcaptureCD & " and LSEN_YN = 0 and NatEMIS = " & gEmisnumber & " and DataYear =" & gYear, cn)
 
             Do Until rs.EOF
                 'The vCol variable puts the values in the correct column

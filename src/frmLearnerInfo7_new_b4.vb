@@ -10,7 +10,7 @@ Public Class frmLearnerInfo7_new_b4
         ''Sets the Closeapplication flag to true
         closeApplicationFlag = True
 
-        Me.Text = "" & gYear & " CLCs Annual Survey [LEARNER INFORMATION] - (Emis Number = " & gEmisnumber & ",  CaptureID = " & (CInt(gcaptureCD)) & ")"
+        Me.Text = "" & gYear & " CLCs Annual Survey [LEARNER INFORMATION] - (Emis Number = " & gEmisnumber & ",  CaptureID = " & gcaptureCD & ")"
 
         gridProgram.SetText(1, 1, "EMIS NUMBER: " & gEmisnumber)
 

@@ -419,7 +419,6 @@ ms_Err:
 
 
     Private Sub YearAgeEnumeration()
-        Dim i As Integer = 0
         Dim j As Short
         gridYears.Clear()
         For j = 15 To 55
@@ -428,7 +427,6 @@ ms_Err:
     End Sub
 
     Public Sub EnumerateYearAge(ByVal grid As AxFPSpread.AxvaSpread, ByVal rowStart As Short, ByVal yearCol As Short, ByVal ageCol As Short)
-        Dim k As Short
         Dim yr As Short
         Dim age As Short
         ' A List's Capacity stays non-zero after Clear, so the year list is built once per run,
@@ -436,9 +434,8 @@ ms_Err:
         If gridYears.Capacity = 0 Then YearAgeEnumeration()
         ' Writes 41 rows from rowStart, for ages 15 to 55. With gYear = 2016 the first row is
         ' ">=2001" / "<=15" and the last is "<=1961" / ">=55".
-        For k = 15 To 55
-            yr = gYear - k
-            age = k
+        For age = 15 To 55
+            yr = gYear - age
             Select Case age
                 Case 15
                     grid.SetText(yearCol, rowStart, ">=" + yr.ToString)
@@ -461,8 +458,6 @@ ms_Err:
     Public Sub ActiveFormCount()
         Dim subExit As Boolean = False
         While True
-
-            Dim currentForms As Object = Application.OpenForms
             Try
                 '==I added both conditions with OR becoz I'm dealing with WinForms and not WindowsApplication by default always has one Windows.Forms.Application.OpenForms.Count ==1 
                 If Application.OpenForms.Count <= 1 And subExit = True Or Application.OpenForms.Count = 0 Then
