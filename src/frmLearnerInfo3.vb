@@ -75,7 +75,6 @@ Public Class frmLearnerInfo3
 
     Private Sub cmdPrintPage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPrintPage.Click
         Dim ans As System.Windows.Forms.DialogResult
-        Dim PrintForm As New PowerPacks.Printing.Compatibility.VB6.Printer
         ''''''''''''''''
         Try
             Dim doc As New System.Drawing.Printing.PrintDocument

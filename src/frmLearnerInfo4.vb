@@ -133,7 +133,6 @@ Public Class frmLearnerInfo4
     Private Sub cmdPrintPage_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPrintPage.Click
 
         Dim PrintDialogResult As System.Windows.Forms.DialogResult
-        Dim MyPrinter As New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
 
         Try
             Dim Doc As New PrintDocument
