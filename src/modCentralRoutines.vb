@@ -313,8 +313,8 @@ ts_Err:
         ErrorMessage("ModCentral Routines", Err.Description, "TestForRecord Routine", Err.Number)
 
     End Function
-    Function safesql(ByRef str_Renamed As String) As String
-        safesql = str_Renamed.Replace("'", "''")
+    Function safesql(ByRef text As String) As String
+        safesql = text.Replace("'", "''")
     End Function
     Function ListItemKeyToId(ByRef Key As String) As String
         ' Drops the first character of the key, so "K12" gives "12" and an empty key gives "".
@@ -415,7 +415,7 @@ ms_Err:
     Public Fet12M As Short
     Public Fet12F As Short
     Public OM As Short
-    Public OF_Renamed As Short
+    Public [OF] As Short
 
 
     Private Sub YearAgeEnumeration()
