@@ -189,11 +189,11 @@ Partial Public Class frmLearnerInfo2
 	End Sub
 	
 	Private Sub SaveEnrolment()
-		Dim GenCD As Object
-		Dim LevelCD As Short
+		Dim row As Object
+		Dim genderCD As Short
 		Dim Q As Object
 		Dim A As Short
-		Dim p As Object
+		Dim levelCD As Object
 		Dim Intans As Short
 		
 		Try
@@ -204,23 +204,23 @@ Partial Public Class frmLearnerInfo2
 			
 			' Rows 10 and 11 become GenderCD 1 and 2, and columns 2 to 9 become levelCD 1 to 8.
 			' For example, row 11, column 4 saves GenderCD 2, levelCD 3.
-			For GenCD = 10 To 11
-				LevelCD = GenCD - 9
+			For row = 10 To 11
+				genderCD = row - 9
 				For A = 2 To 9
 					' Reset on every pass so a value read from one cell is never carried into the
 					' next.
 					Q = Nothing
-					p = A - 1
-					gridEnrolment.GetText(A, GenCD, Q)
+					levelCD = A - 1
+					gridEnrolment.GetText(A, row, Q)
 					If Not Q Is Nothing Then
-						ExecuteWithQuantity("INSERT INTO tbl_Learner_Enrolled(NatEMIS,CaptureCD,ProvinceCD,levelCD,GenderCD,Quantity,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & p & "," & LevelCD & ",?," & gYear & ")", Q)
+						ExecuteWithQuantity("INSERT INTO tbl_Learner_Enrolled(NatEMIS,CaptureCD,ProvinceCD,levelCD,GenderCD,Quantity,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & levelCD & "," & genderCD & ",?," & gYear & ")", Q)
 					End If
 				Next A
-			Next GenCD
+			Next row
 			
 			For A = 2 To 9
 				Q = Nothing
-				p = A - 1
+				levelCD = A - 1
 				gridEnrolment.GetText(A, 9, Q)
 				
 				' A levels offered row is written for every column 2 to 9, with Answer 2 when row
@@ -234,7 +234,7 @@ Partial Public Class frmLearnerInfo2
 					Intans = 1
 				End If
 				
-				cn.Execute("INSERT INTO tbl_Levels_offered(NatEMIS,CaptureCD,ProvinceCD,levelCD,Answer,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & p & "," & Intans & "," & gYear & ")")
+				cn.Execute("INSERT INTO tbl_Levels_offered(NatEMIS,CaptureCD,ProvinceCD,levelCD,Answer,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & levelCD & "," & Intans & "," & gYear & ")")
 			Next A
             ' Reached only when every delete and insert above succeeded, so the button stays
             ' yellow after a failed save.
@@ -302,14 +302,14 @@ Partial Public Class frmLearnerInfo2
 	
 	Private Sub gridEnrolment_EditChange(ByVal sender As System.Object, ByVal e As AxFPSpread._DSpreadEvents_EditChangeEvent) Handles gridEnrolment.EditChange
 		Dim Q As Object
-		Dim ROW_Renamed As Short
+		Dim row As Short
 		Dim col As Short
 		
 		Q = Nothing
 		
-		ROW_Renamed = gridEnrolment.ActiveRow
+		row = gridEnrolment.ActiveRow
 		col = gridEnrolment.ActiveCol
-		Select Case ROW_Renamed
+		Select Case row
 			Case Is = 9 'IF NA CELL IS CHECKED OFF THEN LOCK THE CELL BELOW
 				gridEnrolment.GetText(col, 9, Q)
 				If Q = "X" Or Q = "x" Then
@@ -340,42 +340,42 @@ Partial Public Class frmLearnerInfo2
 	End Sub
 	
 	Private Sub SaveCitizenshipStudents()
-		Dim GenCD As Object
-		Dim LevelCD As Short
+		Dim row As Object
+		Dim genderCD As Short
 		Dim Q As Object
 		Dim A As Short
-		Dim p As Object
+		Dim levelCD As Object
 		
 		Try
 			cn.Execute("Delete from tbl_Learner_Enrolled_Citizenship Where NatEMIS = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear)
 			
-			For GenCD = 18 To 19
-				LevelCD = GenCD - 17
+			For row = 18 To 19
+				genderCD = row - 17
 				For A = 4 To 11
 					Q = Nothing
-					p = A - 3
-					gridEnrolment.GetText(A, GenCD, Q)
+					levelCD = A - 3
+					gridEnrolment.GetText(A, row, Q)
 					If Not Q Is Nothing Then
 						' The value list puts the row-derived code (1 or 2) under GenderCD and the
 						' column-derived code under levelCD, the reverse order of the insert in
 						' SaveEnrolment. For example, row 19, column 6 saves GenderCD 2, levelCD
 						' 3, citizenship 1.
-						ExecuteWithQuantity("INSERT INTO tbl_Learner_Enrolled_Citizenship(NatEMIS,ProvinceCD,CaptureCD,GenderCD,levelCD,Quantity,DataYear,CitezenshipCD)VALUES (" & gEmisnumber & "," & gProvCD & "," & gcaptureCD & "," & LevelCD & "," & p & ",?," & gYear & ",1)", Q)
+						ExecuteWithQuantity("INSERT INTO tbl_Learner_Enrolled_Citizenship(NatEMIS,ProvinceCD,CaptureCD,GenderCD,levelCD,Quantity,DataYear,CitezenshipCD)VALUES (" & gEmisnumber & "," & gProvCD & "," & gcaptureCD & "," & genderCD & "," & levelCD & ",?," & gYear & ",1)", Q)
 					End If
 				Next A
-			Next GenCD
+			Next row
 			
-			For GenCD = 24 To 25
-				LevelCD = GenCD - 23
+			For row = 24 To 25
+				genderCD = row - 23
 				For A = 4 To 11
 					Q = Nothing
-					p = A - 3
-					gridEnrolment.GetText(A, GenCD, Q)
+					levelCD = A - 3
+					gridEnrolment.GetText(A, row, Q)
 					If Not Q Is Nothing Then
-						ExecuteWithQuantity("INSERT INTO tbl_Learner_Enrolled_Citizenship(NatEMIS,ProvinceCD,CaptureCD,GenderCD,levelCD,Quantity,DataYear,CitezenshipCD)VALUES (" & gEmisnumber & "," & gProvCD & "," & gcaptureCD & "," & LevelCD & "," & p & ",?," & gYear & ",2)", Q)
+						ExecuteWithQuantity("INSERT INTO tbl_Learner_Enrolled_Citizenship(NatEMIS,ProvinceCD,CaptureCD,GenderCD,levelCD,Quantity,DataYear,CitezenshipCD)VALUES (" & gEmisnumber & "," & gProvCD & "," & gcaptureCD & "," & genderCD & "," & levelCD & ",?," & gYear & ",2)", Q)
 					End If
 				Next A
-			Next GenCD
+			Next row
             SaveLogData(g_user, g_usercode, "tbl_Learner_Enrolled_Citizenship", gEmisnumber, Now)
         Catch myerror As Exception
             ' SaveEnrolment clears the yellow after its own save; a failed citizenship save marks the
