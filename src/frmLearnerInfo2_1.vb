@@ -20,7 +20,7 @@ Public Class frmLearnerInfo2_1
         GetLevelTotals(Me)
         GetRace()
 
-        ' Row 3, column 6 is the first entry cell: level 1, group 1, gender 1.
+        ' Column 3, row 6 is the first entry cell: level 1, group 1, gender 1.
         gridRace.SetActiveCell(3, 6)
         Dim j As Int16
         ' Where vtotal(j) is zero, column j + 2 is locked, greyed and passed to
@@ -128,10 +128,10 @@ cmdPrintPage_Click_Error:
     End Sub
 
     Private Sub SaveRace()
-        Dim columnCount As Int16
         Dim rowCount As Int16
-        Dim SETA As Int16
-        Dim gprov As Int16
+        Dim columnCount As Int16
+        Dim raceCD As Int16
+        Dim genderCD As Int16
         Dim Quant As Object
         On Error GoTo SaveRace_Error
 
@@ -139,46 +139,46 @@ cmdPrintPage_Click_Error:
         ' re-inserted, so saving twice does not duplicate rows.
         cn.Execute("Delete from tbl_Learner_Race Where LSEN_YN = No and  NatEMIS =" & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear)
 
-        ' Columns 6 to 15 hold five groups of two gender columns each. The group code is (column -
-        ' 4) \ 2, and the gender code is 1 for even columns and 2 for odd ones.
-        For columnCount = 6 To 15
+        ' Rows 6 to 15 hold five groups of two gender rows each. The group code is (row - 4) \ 2,
+        ' and the gender code is 1 for even rows and 2 for odd ones.
+        For rowCount = 6 To 15
 
-            Select Case columnCount
+            Select Case rowCount
                 Case 6, 7
-                    SETA = 1
+                    raceCD = 1
                 Case 8, 9
-                    SETA = 2
+                    raceCD = 2
                 Case 10, 11
-                    SETA = 3
+                    raceCD = 3
                 Case 12, 13
-                    SETA = 4
+                    raceCD = 4
                 Case 14, 15
-                    SETA = 5
+                    raceCD = 5
             End Select
 
-            Select Case columnCount
+            Select Case rowCount
                 Case 6, 8, 10, 12, 14
-                    gprov = 1
+                    genderCD = 1
                 Case Else
-                    gprov = 2
+                    genderCD = 2
             End Select
 
-            ' Rows 3 to 10 hold levels 1 to 8, so LevelCD is the row minus 2.
-            For rowCount = 3 To 10
+            ' Columns 3 to 10 hold levels 1 to 8, so LevelCD is the column minus 2.
+            For columnCount = 3 To 10
                 Quant = Nothing
                 Dim lCD As Int16
-                lCD = rowCount - 2
-                gridRace.GetText(rowCount, columnCount, Quant)
+                lCD = columnCount - 2
+                gridRace.GetText(columnCount, rowCount, Quant)
                 ' Blank cells get no row at all, so on reload they stay blank.
                 If Quant = vbNullString Then GoTo nextit
                 Dim cmdInsert As New ADODB.Command
                 cmdInsert.ActiveConnection = cn
-                cmdInsert.CommandText = "INSERT INTO tbl_Learner_Race(NatEMIS,CaptureCD,ProvinceCD,RaceCD,GenderCD,LevelCD,LSEN_YN,Quantity,DataYear)" & "VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & SETA & "," & gprov & "," & lCD & " ,0,?," & gYear & ")"
+                cmdInsert.CommandText = "INSERT INTO tbl_Learner_Race(NatEMIS,CaptureCD,ProvinceCD,RaceCD,GenderCD,LevelCD,LSEN_YN,Quantity,DataYear)" & "VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & raceCD & "," & genderCD & "," & lCD & " ,0,?," & gYear & ")"
                 cmdInsert.Parameters.Append(cmdInsert.CreateParameter("Quantity", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, Quant))
                 cmdInsert.Execute()
 nextit:
-            Next rowCount
-        Next columnCount
+            Next columnCount
+        Next rowCount
         ' The Save highlight is cleared only after every insert has succeeded; an error jumps past
         ' this line.
         cmdSave.BackColor = System.Drawing.SystemColors.Control
@@ -192,21 +192,21 @@ SaveRace_Error:
 
     Private Sub GetRace()
         On Error GoTo GetRace_Error
-        Dim g As Int16
-        Dim c As Int16
+        Dim col As Int16
+        Dim row As Int16
 
         rs = New ADODB.Recordset
         rs.Open("SELECT * FROM tbl_Learner_Race Where LSEN_YN = No and  NatEMIS =" & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear, cn)
 
         While rs.EOF = False
-            g = CShort(Val(rs.Fields("LevelCD").Value)) + 2
-            ' Inverse of the save mapping: column = 2 * RaceCD + GenderCD + 3, so RaceCD 1 with
-            ' GenderCD 1 lands in column 6, and RaceCD 5 with GenderCD 2 lands in column 15.
-            c = CShort((2 * Val(rs.Fields("RaceCD").Value) + Val(rs.Fields("Gendercd").Value) + 3))
+            col = CShort(Val(rs.Fields("LevelCD").Value)) + 2
+            ' Inverse of the save mapping: row = 2 * RaceCD + GenderCD + 3, so RaceCD 1 with
+            ' GenderCD 1 lands in row 6, and RaceCD 5 with GenderCD 2 lands in row 15.
+            row = CShort((2 * Val(rs.Fields("RaceCD").Value) + Val(rs.Fields("Gendercd").Value) + 3))
             ' A null or "0" quantity leaves the cell blank, so a saved zero comes back empty.
             If IsDBNull(rs.Fields("Quantity").Value) Or rs.Fields("Quantity").Value.ToString().Trim() = "0" Then
             Else
-                gridRace.SetText(g, c, rs.Fields("Quantity").Value)
+                gridRace.SetText(col, row, rs.Fields("Quantity").Value)
             End If
             rs.MoveNext()
         End While
@@ -233,9 +233,9 @@ GetRace_Error:
     End Sub
 
     ''' <summary>
-    ''' For each level row, even columns add up to the gender 1 total and odd columns to the gender
-    ''' 2 total. Both must match that level's headcounts. For example, 4, 3, 0, 2 and 1 in row 3's
-    ''' even columns give 10, which must equal L1M. The first level that fails returns False.
+    ''' For each level column, even rows add up to the gender 1 total and odd rows to the gender 2
+    ''' total. Both must match that level's headcounts. For example, 4, 3, 0, 2 and 1 in column 3's
+    ''' even rows give 10, which must equal L1M. The first level that fails returns False.
     ''' </summary>
     Private Function Audit() As Boolean
         SetTotals_2p3()
@@ -243,40 +243,40 @@ GetRace_Error:
         Dim c As Int16
         For c = 1 To 8
 
-            Dim FT_Total As Int32 = 0
-            Dim PT_Total As Int32 = 0
+            Dim maleTotal As Int32 = 0
+            Dim femaleTotal As Int32 = 0
             Dim v As Int16
             For v = 6 To 15
                 If v Mod 2 = 0 Then
                     Dim tmpvalue2 As Object = Nothing
                     gridRace.GetText(c + 2, v, tmpvalue2)
-                    FT_Total = FT_Total + CInt(tmpvalue2)
+                    maleTotal = maleTotal + CInt(tmpvalue2)
 
                 Else
 
                     Dim tmpvalue As Object = Nothing
                     gridRace.GetText(c + 2, v, tmpvalue)
-                    PT_Total = PT_Total + CInt(tmpvalue)
+                    femaleTotal = femaleTotal + CInt(tmpvalue)
                 End If
             Next
 
             Select Case c
                 Case 1
-                    If FT_Total <> L1M Or PT_Total <> L1F Then Return False
+                    If maleTotal <> L1M Or femaleTotal <> L1F Then Return False
                 Case 2
-                    If FT_Total <> L2M Or PT_Total <> L2F Then Return False
+                    If maleTotal <> L2M Or femaleTotal <> L2F Then Return False
                 Case 3
-                    If FT_Total <> L3M Or PT_Total <> L3F Then Return False
+                    If maleTotal <> L3M Or femaleTotal <> L3F Then Return False
                 Case 4
-                    If FT_Total <> L4M Or PT_Total <> L4F Then Return False
+                    If maleTotal <> L4M Or femaleTotal <> L4F Then Return False
                 Case 5
-                    If FT_Total <> G10M Or PT_Total <> G10F Then Return False
+                    If maleTotal <> G10M Or femaleTotal <> G10F Then Return False
                 Case 6
-                    If FT_Total <> G11M Or PT_Total <> G11F Then Return False
+                    If maleTotal <> G11M Or femaleTotal <> G11F Then Return False
                 Case 7
-                    If FT_Total <> G12M Or PT_Total <> G12F Then Return False
+                    If maleTotal <> G12M Or femaleTotal <> G12F Then Return False
                 Case 8
-                    If FT_Total <> SDM Or PT_Total <> SDF Then Return False
+                    If maleTotal <> SDM Or femaleTotal <> SDF Then Return False
                 Case Else
                     Return False
             End Select
