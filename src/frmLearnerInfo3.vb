@@ -17,7 +17,7 @@ Public Class frmLearnerInfo3
         Me.Left = (Screen.PrimaryScreen.WorkingArea.Width - Me.Width) / 2
         Me.Top = (Screen.PrimaryScreen.WorkingArea.Height - Me.Height) / 2
         Me.Text = "" & gYear & " CLCs Annual Survey [LEARNER INFORMATION]" & " - " & "(Emis Number = " & gEmisnumber & ", " & " CaptureID = " & gcaptureCD & ")"
-        gridAge.SetText(1, 1, "EMIS NUMBER: " & gEmisnumber) 'lng_rows,lng_cols 
+        gridAge.SetText(1, 1, "EMIS NUMBER: " & gEmisnumber) 'Col,Row
         gridAge.SetText(1, 2, "Learner Information")
         gridAge.SetText(1, 45, "<=1963")
         gridAge.SetText(11, 45, ">=53")
@@ -112,34 +112,34 @@ Public Class frmLearnerInfo3
     ''' </summary>
     Private Sub SaveAge()
 
-        Dim col As Short
         Dim row As Short
+        Dim col As Short
         Dim vStd As Object
-        Dim TotalStd As Object
+        Dim age As Object
         Dim vGrade As Object
         '''''''''''''''''''''
         Try
 
             ''''''''First delete what is already there
             cn.Execute("Delete from tbl_Learner_AgeEnrolment Where LSEN_YN = 0 and GenderCD = 1 and NatEMIS = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear)
-            ' Age indexes 7 to 47 only. Index 48 holds the level totals that Audit reads, and it
-            ' is never stored.
-            For col = 7 To 47
-                ' The stored Age is the index plus 8, e.g. index 7 is age 15 and index 47 is age
-                ' 55. GetAge reverses this with Age - 8.
-                TotalStd = col + 8
-                ' Level indexes 2 to 9 map to LevelCD 1 to 8 via row - 1. Index 10 holds the grand
-                ' total and is not stored.
-                For row = 2 To 9
+            ' Age rows 7 to 47 only. Row 48 holds the level totals that Audit reads, and it is
+            ' never stored.
+            For row = 7 To 47
+                ' The stored Age is the row plus 8, e.g. row 7 is age 15 and row 47 is age 55.
+                ' GetAge reverses this with Age - 8.
+                age = row + 8
+                ' Level columns 2 to 9 map to LevelCD 1 to 8 via col - 1. Column 10 holds the
+                ' totals and is not stored.
+                For col = 2 To 9
                     vStd = Nothing
-                    vGrade = row - 1
-                    gridAge.GetText((row), (col), vStd)
+                    vGrade = col - 1
+                    gridAge.GetText((col), (row), vStd)
                     ' GetText leaves vStd as Nothing for an empty cell, so no row is inserted for
                     ' it.
                     If Not vStd Is Nothing Then
                         Dim cmdInsert As New ADODB.Command
                         cmdInsert.ActiveConnection = cn
-                        cmdInsert.CommandText = "INSERT INTO tbl_Learner_AgeEnrolment(NatEMIS,CaptureCD,ProvinceCD,Age,levelCD,GenderCD,LSEN_YN,Quantity,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & TotalStd & "," & vGrade & ",1,0,?," & gYear & ")"
+                        cmdInsert.CommandText = "INSERT INTO tbl_Learner_AgeEnrolment(NatEMIS,CaptureCD,ProvinceCD,Age,levelCD,GenderCD,LSEN_YN,Quantity,DataYear)VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & age & "," & vGrade & ",1,0,?," & gYear & ")"
                         cmdInsert.Parameters.Append(cmdInsert.CreateParameter("Quantity", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, 0, vStd))
                         cmdInsert.Execute()
                     End If
@@ -160,22 +160,20 @@ Public Class frmLearnerInfo3
     ''' Loads saved counts back into the grid, using the inverse of the mapping in SaveAge.
     ''' </summary>
     Private Sub GetAge()
+        Dim vCol As Short
         Dim vRow As Short
-        ' This local hides the form-level vtotal array. Inside GetAge, vtotal is the age index,
-        ' not the level flags.
-        Dim vtotal As Short
         ''''''''''''''''''
         Try
             rs = New ADODB.Recordset
             rs.Open("SELECT * from tbl_Learner_AgeEnrolment Where LSEN_YN = 0 and GenderCD = 1 and NatEMIS = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear =" & gYear, cn)
             Do While Not rs.EOF
-                vRow = rs.Fields("LevelCD").Value + 1
-                vtotal = rs.Fields("Age").Value - 8
+                vCol = rs.Fields("LevelCD").Value + 1
+                vRow = rs.Fields("Age").Value - 8
                 '  val () returns 0 if the field value is not a number
                 If Not IsDBNull(rs.Fields("Quantity").Value) Then
                     ' A zero quantity is left blank rather than written as 0.
                     If Val(rs.Fields("Quantity").Value) <> 0 Then
-                        gridAge.SetText(vRow, vtotal, rs.Fields("Quantity").Value)
+                        gridAge.SetText(vCol, vRow, rs.Fields("Quantity").Value)
                     End If
                 End If
                 rs.MoveNext()
@@ -247,7 +245,7 @@ Public Class frmLearnerInfo3
         Dim vTotValue As Object
         Dim vTot As Object = Nothing
         ' The grand total is read before SetTotals_2p3 runs.
-        gridAge.GetText(10, 48, vTot) 'Row,Col
+        gridAge.GetText(10, 48, vTot) 'Col,Row
 
         '*******New AUDIT ROUTINES*************
         SetTotals_2p3()
@@ -255,44 +253,44 @@ Public Class frmLearnerInfo3
         '*************************************
 
         vTotValue = Nothing
-        gridAge.GetText(2, 48, vTotValue) 'Row,Col
+        gridAge.GetText(2, 48, vTotValue) 'Col,Row
         ' CInt(Nothing) is 0, so an empty total cell counts as 0. Non-numeric text throws, and
         ' nothing here catches it.
         If CInt(vTotValue) <> L1M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(3, 48, vTotValue) 'Row,Col
+        gridAge.GetText(3, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> L2M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(4, 48, vTotValue) 'Row,Col
+        gridAge.GetText(4, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> L3M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(5, 48, vTotValue) 'Row,Col
+        gridAge.GetText(5, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> L4M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(6, 48, vTotValue) 'Row,Col
+        gridAge.GetText(6, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> G10M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(7, 48, vTotValue) 'Row,Col
+        gridAge.GetText(7, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> G11M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(8, 48, vTotValue) 'Row,Col
+        gridAge.GetText(8, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> G12M Then
             Return False
         End If
         vTotValue = Nothing
-        gridAge.GetText(9, 48, vTotValue) 'Row,Col
+        gridAge.GetText(9, 48, vTotValue) 'Col,Row
         If CInt(vTotValue) <> SDM Then
             Return False
         End If

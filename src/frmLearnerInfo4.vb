@@ -164,28 +164,28 @@ Public Class frmLearnerInfo4
     End Sub
 
     Private Sub SaveAge()
-        Dim b As Short
-        Dim a As Short
+        Dim row As Short
+        Dim col As Short
         Try
 
             ' Saving replaces every female, non-LSEN row for this centre, capture and year. Cells
             ' left empty are not written, so their earlier rows are gone after the save.
             cn.Execute("Delete from tbl_Learner_AgeEnrolment Where LSEN_YN = 0 and GenderCD = 2 and NatEMIS = " + CStr(gEmisnumber) + " and CaptureCD = " + CStr(gcaptureCD) + " and DataYear =" + CStr(gYear))
 
-            Dim r As Object
-            Dim c As Object
+            Dim age As Object
+            Dim quantity As Object
             ' Grid rows 7 to 47 hold ages, with Age = row + 8. Columns 2 to 9 hold levels, with
             ' levelCD = column - 1. For example, row 7, column 2 is stored as Age 15, levelCD 1.
-            For b = 7 To 47
-                r = b + 8
-                For a = 2 To 9
-                    c = Nothing
-                    Dim levelCD As Object = a - 1
-                    gridAge.GetText(a, b, c)
-                    If (c) IsNot Nothing Then
+            For row = 7 To 47
+                age = row + 8
+                For col = 2 To 9
+                    quantity = Nothing
+                    Dim levelCD As Object = col - 1
+                    gridAge.GetText(col, row, quantity)
+                    If (quantity) IsNot Nothing Then
 
                         cn.Execute("INSERT INTO tbl_Learner_AgeEnrolment(NatEMIS,CaptureCD,ProvinceCD,Age,levelCD,GenderCD,LSEN_YN,Quantity,DataYear)" _
-                                   & "VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & r & "," & levelCD & ",2,0," & CDbl(c) & "," & gYear & ")")
+                                   & "VALUES (" & gEmisnumber & "," & gcaptureCD & "," & gProvCD & "," & age & "," & levelCD & ",2,0," & CDbl(quantity) & "," & gYear & ")")
 
                     End If
                 Next
@@ -204,8 +204,8 @@ Public Class frmLearnerInfo4
     End Sub
 
     Private Sub GetAge()
-        Dim levelCD As Short
-        Dim n As Short
+        Dim col As Short
+        Dim row As Short
         Try
 
 
@@ -214,15 +214,15 @@ Public Class frmLearnerInfo4
 
             While Not rs.EOF
 
-                levelCD = rs.Fields("LevelCD").Value + 1
+                col = rs.Fields("LevelCD").Value + 1
                 ' This is the reverse of the mapping in SaveAge: column = LevelCD + 1 and row =
                 ' Age - 8. A stored Age of 15 lands on row 7.
-                n = rs.Fields("Age").Value - 8
+                row = rs.Fields("Age").Value - 8
                 If Not IsDBNull(rs.Fields("Quantity").Value) Then
                     ' Zero quantities are not written back, so those cells stay blank.
                     If Val(rs.Fields("Quantity").Value) <> 0 Then
 
-                        gridAge.SetText(levelCD, n, rs.Fields("Quantity").Value)
+                        gridAge.SetText(col, row, rs.Fields("Quantity").Value)
 
                     End If
                 End If
