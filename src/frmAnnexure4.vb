@@ -48,13 +48,13 @@ Public Class frmAnnexure4
     End Sub
     Private Sub SaveAnnexure()
 
-        Dim OKtoSAVE As Integer = 0
-        Dim x As Integer
+        Dim row As Integer = 0
+        Dim countryCD As Integer
         Dim AddQuery As String
         Dim QTY As String
         Dim DeleteQuery As String
 
-        Dim y As Integer
+        Dim quantity As Integer
 
         OpenCon()
         ' Codes above 180 belong to this screen and codes up to 180 to other pages, so this delete
@@ -62,32 +62,32 @@ Public Class frmAnnexure4
         DeleteQuery = "Delete * from tbl_AnnexureA where NatEmis = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and DataYear = " & gYear & " and CountryCD > 180"
         cn.Execute(DeleteQuery)
         QTY = ""
-        x = 0
-        y = 0
-        OKtoSAVE = 4
+        countryCD = 0
+        quantity = 0
+        row = 4
         Do
-            grid.row = OKtoSAVE
+            grid.row = row
             grid.col = 2
             QTY = grid.Value.ToString
-            Integer.TryParse(QTY, y)
+            Integer.TryParse(QTY, quantity)
             ' A zero or unparsable cell stores no row, and the load then leaves that cell blank.
-            If y <> 0 Then
+            If quantity <> 0 Then
                 ' Grid rows 4 to 7 map to CountryCD 181 to 184, so row 4 saves as 181 and row 7 as
                 ' 184.
-                x = OKtoSAVE + 177
+                countryCD = row + 177
                 OpenCon()
-                AddQuery = "Insert into tbl_AnnexureA(NatEmis,ProvinceCD,CaptureCD,CountryCD,DataYear,Quantity)VALUES(" & gEmisnumber & "," & gProvCD & "," & gcaptureCD & "," & x & "," & gYear & "," & y & ")"
+                AddQuery = "Insert into tbl_AnnexureA(NatEmis,ProvinceCD,CaptureCD,CountryCD,DataYear,Quantity)VALUES(" & gEmisnumber & "," & gProvCD & "," & gcaptureCD & "," & countryCD & "," & gYear & "," & quantity & ")"
                 cn.Execute(AddQuery)
                 CloseCon()
             End If
-            OKtoSAVE = OKtoSAVE + 1
-            If OKtoSAVE > 7 Then
+            row = row + 1
+            If row > 7 Then
                 Exit Sub
             End If
         Loop
 
     End Sub
-    Private Sub frmAnnexure_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmAnnexure4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Text = gYear.ToString & " CLCs Annual Survey (Emis Number = " & gEmisnumber & ",  CaptureID = " & gcaptureCD & ") - Annexure A (ZIM - ZZZ)"
         GetAnnexure()
     End Sub
@@ -100,7 +100,7 @@ Public Class frmAnnexure4
 
         Dim Total_Students As UInt16 = 0
         Dim SQlTotals As String
-        Dim Hold_got_numbers As UInt16 = 0
+        Dim savedTotal As UInt16 = 0
         Dim y As Byte = 4
         Dim Holdval As Object
         Do
@@ -122,9 +122,9 @@ altExit:
             ' Jet names an unaliased sum column Expr1000. With no matching rows the sum is null
             ' and counts as zero.
             If Not IsDBNull(rs.Fields("Expr1000").Value) Then
-                Hold_got_numbers = CInt(rs.Fields("Expr1000").Value.ToString)
+                savedTotal = CInt(rs.Fields("Expr1000").Value.ToString)
             Else
-                Hold_got_numbers = 0
+                savedTotal = 0
             End If
             Exit Do
         Loop
@@ -132,7 +132,7 @@ altExit:
         CloseCon()
         ' The grand total in cell (5,7) is these four cells plus the saved quantities of all codes
         ' up to 180.
-        Total_Students = Total_Students + Hold_got_numbers
+        Total_Students = Total_Students + savedTotal
         grid.SetText(5, 7, Total_Students)
     End Sub
     Private Sub GetAnnexure()
@@ -143,7 +143,7 @@ altExit:
         Dim rs As New Recordset
         Dim rs2 As New Recordset
         Dim SQlTotals As String
-        Dim excelrow As Integer
+        Dim row As Integer
 
         sqlAnnexure1 = "SELECT * from tbl_AnnexureA Where NatEMIS = " & gEmisnumber & " and CaptureCD = " & gcaptureCD & " and CountryCD > 180 and DataYear =" & gYear & "and ProvinceCD =" & gProvCD
         ' This sum covers every CountryCD, so it matches the total built during editing.
@@ -155,10 +155,10 @@ altExit:
             Select Case rs.Fields("CountryCD").Value.ToString
                 Case "181", "182", "183", "184"
                     ' This reverses the save mapping: CountryCD 183 minus 177 gives grid row 6.
-                    excelrow = rs.Fields("CountryCD").Value.ToString - 177
+                    row = rs.Fields("CountryCD").Value.ToString - 177
                     If rs.Fields("Quantity").Value.ToString = "0" Then
                     Else
-                        grid.SetText(2, excelrow, rs.Fields("Quantity").Value.ToString)
+                        grid.SetText(2, row, rs.Fields("Quantity").Value.ToString)
                     End If
             End Select
             rs.MoveNext()

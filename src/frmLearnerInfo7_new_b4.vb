@@ -5,7 +5,7 @@ Public Class frmLearnerInfo7_new_b4
     Inherits System.Windows.Forms.Form
     Private vtotal(9) As Short
     Dim rs As ADODB.Recordset
-    Private Sub frmLearnerInfo7_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmLearnerInfo7_new_b4_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         ''Sets the Closeapplication flag to true
         closeApplicationFlag = True
@@ -29,7 +29,7 @@ Public Class frmLearnerInfo7_new_b4
 
     End Sub
 
-    Private Sub frmLearnerInfo7_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmLearnerInfo7_new_b4_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         CloseCon()
 
@@ -110,7 +110,7 @@ Public Class frmLearnerInfo7_new_b4
     Private Sub gridSNELOLT_MouseDown(ByRef Button As Short, ByRef Shift As Short, ByRef X As Single, ByRef Y As Single)
         Me.cmdSave.BackColor = System.Drawing.Color.Yellow
     End Sub
-    Private Sub gridFirstTimeEnrolment_KeyPressEvent(ByVal sender As Object, ByVal e As AxFPSpread._DSpreadEvents_KeyPressEvent) Handles gridProgram.KeyPressEvent
+    Private Sub gridProgram_KeyPressEvent(ByVal sender As Object, ByVal e As AxFPSpread._DSpreadEvents_KeyPressEvent) Handles gridProgram.KeyPressEvent
         ' A yellow Save button marks unsaved edits, and a successful save resets it to the system
         ' colour. The navigation buttons pass this button to CheckSaveButton.
         Me.cmdSave.BackColor = System.Drawing.Color.Yellow
