@@ -208,15 +208,15 @@ Public Class frmEducatorData
 
             Vgend = Nothing
             Vrac = Nothing
-            Vcitizen = Nothing
+            VCitizen = Nothing
 
             'Validate - Gender, race, citizenship
             gridgeneral.GetText(2, 8, Vgend)
             gridgeneral.GetText(9, 12, Vrac)
-            gridgeneral.GetText(9, 8, Vcitizen)
+            gridgeneral.GetText(9, 8, VCitizen)
             ' The checks run in the order citizenship, gender, population group. The first missing
             ' answer gets focus and stops the save.
-            If Vcitizen Is Nothing Then
+            If VCitizen Is Nothing Then
                 MsgBox("You must answer the question on citizenship.")
                 gridgeneral.SetActiveCell(9, 8)
                 Exit Sub
@@ -335,110 +335,110 @@ Public Class frmEducatorData
             rs.Fields("idnumber").Value = Vedid
             rs.Fields("ProvinceCD").Value = gProvCD
 
-            Dim mySchoolCDX
+            Dim cellValue
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 3, mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 3, cellValue)
             ' Val turns the cell text into a number, so a blank cell is stored as 0 and "12abc" is
             ' stored as 12.
-            rs.Fields("category").Value = Val(mySchoolCDX)
+            rs.Fields("category").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 4, mySchoolCDX)
-            rs.Fields("title").Value = safesql(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 4, cellValue)
+            rs.Fields("title").Value = safesql(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(8, 4, mySchoolCDX)
-            rs.Fields("surname").Value = safesql(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(8, 4, cellValue)
+            rs.Fields("surname").Value = safesql(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(4, 4, mySchoolCDX)
-            rs.Fields("initials").Value = safesql(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(4, 4, cellValue)
+            rs.Fields("initials").Value = safesql(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 8, mySchoolCDX)
-            rs.Fields("citizenship").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 8, cellValue)
+            rs.Fields("citizenship").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(5, 9, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("citizenshipcountry").Value = safesql(mySchoolCDX.ToString)
+            cellValue = Nothing
+            gridgeneral.GetText(5, 9, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("citizenshipcountry").Value = safesql(cellValue.ToString)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 5, mySchoolCDX)
-            rs.Fields("persalno").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 5, cellValue)
+            rs.Fields("persalno").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(8, 5, mySchoolCDX)
-            rs.Fields("employeenumber").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(8, 5, cellValue)
+            rs.Fields("employeenumber").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 12, mySchoolCDX)
-            rs.Fields("dateofbirth").Value = (mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 12, cellValue)
+            rs.Fields("dateofbirth").Value = (cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 7, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("sace").Value = safesql(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 7, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("sace").Value = safesql(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 12, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
+            cellValue = Nothing
+            gridgeneral.GetText(9, 12, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
             ' The population group code is stored as the cell text, not through Val, so a blank
             ' cell is saved as "".
-            rs.Fields("raceCD").Value = (mySchoolCDX)
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 13, mySchoolCDX)
+            rs.Fields("raceCD").Value = (cellValue)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 13, cellValue)
 
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("cellphone").Value = safesql(mySchoolCDX)
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(8, 13, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("telephone_home").Value = safesql(mySchoolCDX)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("cellphone").Value = safesql(cellValue)
+            cellValue = Nothing
+            gridgeneral.GetText(8, 13, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("telephone_home").Value = safesql(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 14, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("homelanguageCD").Value = Val(mySchoolCDX)
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 8, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("genderCD").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 14, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("homelanguageCD").Value = Val(cellValue)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 8, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("genderCD").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 15, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("disabilityCD").Value = Val(mySchoolCDX)
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(2, 16, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("DisabilityOther").Value = safesql(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 15, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("disabilityCD").Value = Val(cellValue)
+            cellValue = Nothing
+            gridgeneral.GetText(2, 16, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("DisabilityOther").Value = safesql(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 18, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("actualcategoryCD").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 18, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("actualcategoryCD").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 19, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("NatureofappointmentCD").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 19, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("NatureofappointmentCD").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 20, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("AppointmentDurationCD").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 20, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("AppointmentDurationCD").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 21, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("RemunerationCD").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 21, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("RemunerationCD").Value = Val(cellValue)
 
-            mySchoolCDX = Nothing
-            gridgeneral.GetText(9, 22, mySchoolCDX)
-            If mySchoolCDX Is Nothing Then mySchoolCDX = ""
-            rs.Fields("ictusage").Value = Val(mySchoolCDX)
+            cellValue = Nothing
+            gridgeneral.GetText(9, 22, cellValue)
+            If cellValue Is Nothing Then cellValue = ""
+            rs.Fields("ictusage").Value = Val(cellValue)
 
             ' Every save marks the educator active again, including edits.
             rs.Fields("activestatus").Value = True
@@ -549,24 +549,24 @@ Public Class frmEducatorData
         With gridgeneral
 
             '1. EDUCATOR DETAILS
-            Dim strsurname
-            strsurname = Nothing
-            .GetText(2, 4, strsurname)
+            Dim strTitle
+            strTitle = Nothing
+            .GetText(2, 4, strTitle)
             .Col = 2
             .Row = 4
-            If strsurname Is Nothing Then
+            If strTitle Is Nothing Then
                 .BackColor = Color.Yellow
                 EducatorRequiredFields = False
             Else
                 .BackColor = Color.White
             End If
 
-            Dim strResidence
-            strResidence = Nothing
-            gridgeneral.GetText(7, 21, strResidence)
+            Dim strRemuneration
+            strRemuneration = Nothing
+            gridgeneral.GetText(7, 21, strRemuneration)
             .Col = 7
             .Row = 21
-            If strResidence Is Nothing Then
+            If strRemuneration Is Nothing Then
                 .BackColor = Color.Yellow
                 EducatorRequiredFields = False
             Else
@@ -660,24 +660,24 @@ Public Class frmEducatorData
                 .BackColor = Color.White
             End If
 
-            Dim strResidence1
-            strResidence1 = Nothing
-            gridgeneral.GetText(7, 21, strResidence1)
+            Dim strRemuneration1
+            strRemuneration1 = Nothing
+            gridgeneral.GetText(7, 21, strRemuneration1)
             .Col = 7
             .Row = 21
-            If strResidence1 Is Nothing Then
+            If strRemuneration1 Is Nothing Then
                 .BackColor = Color.Yellow
                 EducatorRequiredFields = False
             Else
                 .BackColor = Color.White
             End If
 
-            Dim strOsorise
-            strOsorise = Nothing
-            gridgeneral.GetText(7, 22, strOsorise)
+            Dim strIctUsage
+            strIctUsage = Nothing
+            gridgeneral.GetText(7, 22, strIctUsage)
             .Col = 7
             .Row = 22
-            If strOsorise Is Nothing Then
+            If strIctUsage Is Nothing Then
                 .BackColor = Color.Yellow
                 EducatorRequiredFields = False
             Else
@@ -702,18 +702,18 @@ Public Class frmEducatorData
             For intcnt = 28 To 37 'start from row 28
 
                 'Save course details per row
-                Dim strField As Object
-                Dim intFirstYear
-                Dim intHours, intCode
+                Dim strCourseName As Object
+                Dim intOwn
+                Dim intHours, intDepartment
                 Dim strProvider
-                strField = Nothing
+                strCourseName = Nothing
                 intHours = Nothing
                 strProvider = Nothing
-                intFirstYear = Nothing
-                intCode = Nothing
-                gridgeneral.GetText(2, intcnt, strField)
-                gridgeneral.GetText(5, intcnt, intFirstYear)
-                gridgeneral.GetText(6, intcnt, intCode)
+                intOwn = Nothing
+                intDepartment = Nothing
+                gridgeneral.GetText(2, intcnt, strCourseName)
+                gridgeneral.GetText(5, intcnt, intOwn)
+                gridgeneral.GetText(6, intcnt, intDepartment)
                 gridgeneral.GetText(7, intcnt, intHours)
                 gridgeneral.GetText(8, intcnt, strProvider)
 
@@ -723,20 +723,20 @@ Public Class frmEducatorData
                     intHours = 0
                 End If
 
-                If Not intFirstYear Is Nothing Then
-                    If TypeOf intFirstYear Is String Then
-                        If intFirstYear = "" Then intFirstYear = 0
+                If Not intOwn Is Nothing Then
+                    If TypeOf intOwn Is String Then
+                        If intOwn = "" Then intOwn = 0
                     End If
                 Else
-                    intFirstYear = 0
+                    intOwn = 0
                 End If
 
-                If Not intCode Is Nothing Then
-                    If TypeOf intCode Is String Then
-                        If intCode = "" Then intCode = 0
+                If Not intDepartment Is Nothing Then
+                    If TypeOf intDepartment Is String Then
+                        If intDepartment = "" Then intDepartment = 0
                     End If
                 Else
-                    intCode = 0
+                    intDepartment = 0
                 End If
 
                 If Not strProvider Is Nothing Then
@@ -750,14 +750,14 @@ Public Class frmEducatorData
                 ' A row is saved only when its course name in column 2 has text. An empty name
                 ' cell returns Nothing, which compares equal to "", so that row is skipped even if
                 ' hours or provider were typed.
-                If strField <> "" Then
+                If strCourseName <> "" Then
 
                     Dim strSql As String
                     ' Column 5 goes to Own, column 6 to Department, column 7 to CourseHours and
                     ' column 8 to CourseProvider. Numbers are written unquoted, so blanks must
                     ' already be 0. For example, a course with 12 hours and no provider inserts
                     ' 12, '' , 0, 0, and a name like O'Brien is written as O''Brien.
-                    strSql = ("Insert into tbl_Educator_Training(NatEmis, IDnumber,CaptureCD, Datayear,CourseName,CourseHours,CourseProvider,Own,Department)" & "VALUES " & "(" & gEmisnumber & "," & "'" & Replace(Vedid, "'", "''") & "'," & gcaptureCD & "," & gYear & ",'" & Replace(CStr(strField), "'", "''") & "'," & intHours & ",'" & Replace(CStr(strProvider), "'", "''") & "'," & intFirstYear & "," & intCode & ")")
+                    strSql = ("Insert into tbl_Educator_Training(NatEmis, IDnumber,CaptureCD, Datayear,CourseName,CourseHours,CourseProvider,Own,Department)" & "VALUES " & "(" & gEmisnumber & "," & "'" & Replace(Vedid, "'", "''") & "'," & gcaptureCD & "," & gYear & ",'" & Replace(CStr(strCourseName), "'", "''") & "'," & intHours & ",'" & Replace(CStr(strProvider), "'", "''") & "'," & intOwn & "," & intDepartment & ")")
 
                     cn.Execute(strSql)
 
